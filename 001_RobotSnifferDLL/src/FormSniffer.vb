@@ -533,7 +533,7 @@ Public Class FormSniffer
 
             ' The port name is read from the live port each time, so each log line shows the port
             ' that sent the data.
-            Dim sCOM As String = phl1.SerialPort_Int.f.PortName
+            Dim sCOM As String = phl1.SerialPort_Int.BasePort.PortName
             Dim ts As Date = Now
 
 
@@ -570,7 +570,7 @@ Public Class FormSniffer
 
         Else
 
-            Dim sCOM As String = phl2.SerialPort_Int.f.PortName
+            Dim sCOM As String = phl2.SerialPort_Int.BasePort.PortName
             Dim ts As Date = Now
 
             m_frameDataIn2.DecodeCheckReceivedData(Data, m_MessagesFIFOIn2, True)

@@ -24,7 +24,7 @@ Public Class FormTestLibrary
     Private WithEvents oStackApl As rs232_Th_Stack_apl_MILEVIA
 
     Dim oStackPort As rs232_Stack_dll
-    Dim myPort As SerialPort
+    Dim myPort As IO.Ports.SerialPort
 
     Dim bPortConnected As Boolean
     Dim bStationConnected As Boolean

@@ -412,7 +412,7 @@ Friend Class SearchConnectUSB
     Protected Overrides Sub RaiseNewConnection(Protocol As clsFrameRs232.EnumProtocolRs232, sStationModel As String, pcDevice As Byte, stationDevice As Byte)
         If CheckStationModel(sStationModel) Then
             Dim connectionData As CConnectionData = New CConnectionData()
-            connectionData.PortName = m_SerialPort_Int.d.PortName
+            connectionData.PortName = m_SerialPort_Int.BasePort.PortName
             connectionData.PCNumDevice = pcDevice
             connectionData.StationNumDevice = stationDevice
             connectionData.FrameProtocol = Protocol

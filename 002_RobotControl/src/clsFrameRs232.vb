@@ -631,7 +631,7 @@ Friend Class clsFrameRs232
 
             CheckDecodeFrame = EnumFrameError.Ok
         Catch ex As Exception
-            ret.Add(fError & EnumFrameError.Exception.ToString, New List(Of Byte).ToArray)
+            ret.Add(fError & EnumFrameError.Exception.ToString, (New List(Of Byte)).ToArray)
             CheckDecodeFrame = EnumFrameError.Exception
         End Try
 

@@ -220,6 +220,14 @@ Friend Class cls_EnumConstMILEVIA
         Stand_To_Sleep = 1
         Sleep = 2
         Hibernation = 3
+        Actually_Soldering = 4
+
+    End Enum
+
+    Public Enum Tool As Integer
+
+        DESOLDER_A_25W_RED_DC = 5
+        DESOLDER_A_45W_RED_DC = 6
 
     End Enum
 

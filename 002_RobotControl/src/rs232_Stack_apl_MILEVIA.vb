@@ -632,7 +632,7 @@ Friend Class rs232_Stack_apl_MILEVIA
 
         Select Case Tipo
 
-            Case rs232_Stack_dll.EnumError.Fatal_Serial_Port
+            Case rs232_Stack_dll.EnumError.Fatal_phl
 
                 RaiseEvent ErrorSerialPort(rs232_Th_Stack_apl_MILEVIA.EnumConnectError.ERROR_PHL, sMessage)
 
