@@ -132,6 +132,8 @@ Public Class FormSniffer
 
     Private Sub FormSniffer_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
+        myLoadSettings()
+
         labSerialPort1.Visible = True
         cbSerialPort1.Visible = True
         labSerialPort2.Visible = True
@@ -160,6 +162,8 @@ Public Class FormSniffer
     End Sub
 
     Private Sub FormSniffer_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+
+        mySaveSettings()
 
         StopSniffer()
 

@@ -11,8 +11,9 @@ Public Class COrders
     Private sFindValue As String
 
     ''' <summary>
-    ''' The match is case-sensitive. Any other string, including "sold" or "", leaves Station_type
-    ''' at its default enum value, and the Case Else in myLoadOrders then loads the DTPS list.
+    ''' The match is case-sensitive. Any other string, such as the combo keys "DM", "JT" and "FAE",
+    ''' leaves Station_type UNKNOWN and is looked up by the string-keyed myLoadOrders, where an
+    ''' unlisted key, including "sold" or "", loads the DTPS list.
     ''' </summary>
     Public Sub New(ByVal sModel As String)
 
@@ -30,7 +31,11 @@ Public Class COrders
         End If
 
         m_Type = Station_type
-        myLoadOrders(Station_type)
+        If Station_type = eStationType.UNKNOWN Then
+            myLoadOrders(sModel)
+        Else
+            myLoadOrders(Station_type)
+        End If
 
     End Sub
 

@@ -53,7 +53,7 @@ Friend MustInherit Class CSearchConnect
         Public Sub Reset()
             m_PortName = ""
             m_iReintentosHS = 0
-            m_Conection_FrameProtocol = clsFrameRs232.EnumProtocolRs232.NoAddresses
+            m_Conection_FrameProtocol = clsFrameRs232.EnumProtocolRs232.Unknown
             m_stationNumDevice = 0
 
         End Sub

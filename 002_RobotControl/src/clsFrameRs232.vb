@@ -753,6 +753,7 @@ Friend Class clsFrameRs232
                                     Array.Copy(vals.Item(fDAT), valData, 5)
                                 End If
                             End If
+                            msg = New FIFO_MessagesRs232.Message
                             msg.DeviceSource = iSource
                             msg.DeviceTarget = iTarget
                             msg.ControlHeader = result

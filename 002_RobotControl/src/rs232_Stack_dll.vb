@@ -94,6 +94,7 @@ Friend Class rs232_Stack_dll
 
         'Serial port initialization
         phl = New rs232_Stack_phl(Port)
+        SerialPort = Port
         WithAddresses = pWithAddresses
         LocalAddress = pLocalAddress
 
@@ -320,6 +321,7 @@ Friend Class rs232_Stack_dll
                                         System.Array.Copy(cadena, 2 + LENGTH_CODE, frameData, 0, LENGTH_DATA)
                                     End If
                                 End If
+                                MessageRxFIFO = New FIFO_MessagesRs232.Message
                                 MessageRxFIFO.DeviceSource = locDeviceSource
                                 MessageRxFIFO.DeviceTarget = locDeviceTarget
                                 MessageRxFIFO.ControlHeader = locControlHeader
