@@ -1,0 +1,106 @@
+Imports System.Reflection
+
+' Forms tests share the one UI and the stand-in ports: run them one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' Drives the forms as a user would: pumps the UI while waiting, and answers message boxes.
+''' </summary>
+Friend Module UI
+
+    ''' <summary>
+    ''' Pumps the UI until the condition holds or the time runs out; returns the condition.
+    ''' </summary>
+    Function WaitUntil(condition As Func(Of Boolean), Optional seconds As Double = 10) As Boolean
+        Dim limit = Date.Now.AddSeconds(seconds)
+        Do Until condition()
+            If Date.Now > limit Then Return False
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Return True
+    End Function
+
+    Sub Pump(seconds As Double)
+        WaitUntil(Function() False, seconds)
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action, then keeps pumping for the given time; every message box shown meanwhile
+    ''' (on any thread) is closed, and its text is returned.
+    ''' </summary>
+    Function MessageBoxesDuring(action As Action, Optional seconds As Double = 0.5) As List(Of String)
+        Dim texts As New List(Of String)
+        Dim field = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim closer As New Timer With {.Interval = 50}
+        AddHandler closer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                        If field.DeclaringType.IsInstanceOfType(f) AndAlso f.Visible Then
+                                            texts.Add(CStr(field.GetValue(f)))
+                                            f.DialogResult = DialogResult.OK
+                                            f.Close()
+                                        End If
+                                    Next
+                                End Sub
+        closer.Start()
+        Try
+            action()
+            Pump(seconds)
+        Finally
+            closer.Stop()
+            closer.Dispose()
+        End Try
+        Return texts
+    End Function
+
+    ''' <summary>
+    ''' The station stand-ins' program (built by stubs/run.sh, which runs the tests).
+    ''' </summary>
+    ReadOnly Property StationStub As String
+        Get
+            Return Environment.GetEnvironmentVariable("STATION_STUB")
+        End Get
+    End Property
+
+End Module
+
+''' <summary>
+''' One station stand-in on a new pseudo-terminal pair: the program's end is the given port name
+''' (/dev/ttyUSBn, in the private /dev that stubs/run.sh gives the tests).
+''' </summary>
+Friend Class StationStandIn
+    Implements IDisposable
+
+    Private ReadOnly m_Socat As Process
+    Private m_Station As Process
+    Private ReadOnly m_End As String
+    Public ReadOnly Port As String
+
+    Public Sub New(port As String, Optional stationArgs As String = Nothing)
+        Me.Port = port
+        m_End = IO.Path.Combine(IO.Path.GetTempPath(), "station-" & Guid.NewGuid().ToString("N"))
+        m_Socat = Process.Start(New ProcessStartInfo("socat", "pty,link=" & port & ",raw,echo=0 pty,link=" & m_End & ",raw,echo=0") With {.UseShellExecute = False})
+        If Not WaitUntil(Function() IO.File.Exists(port) AndAlso IO.File.Exists(m_End), 5) Then Throw New InvalidOperationException("socat made no " & port)
+        If stationArgs IsNot Nothing Then StartStation(stationArgs)
+    End Sub
+
+    Public Sub StartStation(stationArgs As String)
+        m_Station = Process.Start(New ProcessStartInfo("mono", """" & StationStub & """ " & m_End & " " & stationArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        ' The stand-in prints its first line once the port is open.
+        m_Station.StandardOutput.ReadLine()
+        m_Station.BeginOutputReadLine()
+    End Sub
+
+    Public Sub StopStation()
+        If m_Station IsNot Nothing AndAlso Not m_Station.HasExited Then m_Station.Kill()
+        m_Station?.WaitForExit()
+        m_Station = Nothing
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        StopStation()
+        If Not m_Socat.HasExited Then m_Socat.Kill()
+        m_Socat.WaitForExit()
+    End Sub
+
+End Class
