@@ -270,7 +270,6 @@ Partial Class FormTestLibrary
         Me.butRepeat.TabIndex = 9
         Me.butRepeat.Text = "Repeat All Commands (Read)"
         Me.butRepeat.UseVisualStyleBackColor = True
-        Me.butRepeat.Visible = False
         '
         'numPorts
         '

@@ -206,6 +206,14 @@ Public Class FormTestLibrary
 
     Public Sub LogAdd(ByVal sText As String)
 
+        ' The stack's threads log through the UI thread: two threads drawing the log at once can
+        ' hang it, and one that waits for the UI thread while it holds the stack's send lock
+        ' deadlocks with a UI thread sending.
+        If TextBox1.InvokeRequired Then
+            TextBox1.BeginInvoke(New Action(Of String)(AddressOf LogAdd), sText)
+            Exit Sub
+        End If
+
         ' AppendText scrolls the log to its end.
         TextBox1.AppendText(sText & ControlChars.CrLf)
 
@@ -403,7 +411,7 @@ Public Class FormTestLibrary
                     Else
                         ' An order without "x" is sent with an empty port, which becomes -1, so no
                         ' port or tool is appended.
-                        myLogSendManual(read_write, com.Trim, "", port.Trim, tool.Trim)
+                        myLogSendManual(read_write, com, "", port.Trim, tool.Trim)
                     End If
 
                 End If

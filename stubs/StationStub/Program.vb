@@ -36,11 +36,12 @@ Module Program
                 If n <= 0 Then Return 0
                 For k = 0 To n - 1
                     Dim b = buffer(k)
-                    If b = STX Then frame.Clear()
+                    ' The byte after ETX is the BCC, whatever its value, and ends the frame.
+                    Dim isBCC = frame.Count > 0 AndAlso frame(frame.Count - 1) = ETX
+                    If b = STX AndAlso Not isBCC Then frame.Clear()
                     If frame.Count = 0 AndAlso b <> STX Then Continue For
                     frame.Add(b)
-                    ' The byte after ETX is the BCC and ends the frame.
-                    If frame.Count >= 2 AndAlso frame(frame.Count - 2) = ETX Then
+                    If isBCC Then
                         Dim reply = Answer(frame.ToArray())
                         If reply IsNot Nothing Then
                             output.Write(reply, 0, reply.Length)

@@ -87,8 +87,9 @@ Friend Class StationStandIn
     Public Sub StartStation(stationArgs As String)
         m_Station = Process.Start(New ProcessStartInfo("mono", """" & StationStub & """ " & m_End & " " & stationArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         ' The stand-in prints its first line once the port is open.
-        m_Station.StandardOutput.ReadLine()
-        m_Station.BeginOutputReadLine()
+        Dim output = m_Station.StandardOutput
+        output.ReadLine()
+        Threading.Tasks.Task.Run(Function() output.ReadToEnd())
     End Sub
 
     Public Sub StopStation()
