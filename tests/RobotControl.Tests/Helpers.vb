@@ -92,6 +92,19 @@ Friend Class StationStandIn
         Threading.Tasks.Task.Run(Function() output.ReadToEnd())
     End Sub
 
+    ''' <summary>
+    ''' Writes raw bytes from the station's end, as a station would, each chunk on its own.
+    ''' </summary>
+    Public Sub WriteFromStation(ParamArray chunks As Byte()())
+        Using output As New IO.FileStream(m_End, IO.FileMode.Open, IO.FileAccess.Write, IO.FileShare.ReadWrite)
+            For Each chunk In chunks
+                output.Write(chunk, 0, chunk.Length)
+                output.Flush()
+                Threading.Thread.Sleep(150)
+            Next
+        End Using
+    End Sub
+
     Public Sub StopStation()
         If m_Station IsNot Nothing AndAlso Not m_Station.HasExited Then m_Station.Kill()
         m_Station?.WaitForExit()

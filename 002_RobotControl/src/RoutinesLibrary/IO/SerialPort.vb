@@ -74,6 +74,8 @@ Public Class SerialPort
     Public Function ReadBytesFromPort(ByVal MaxBytes As Integer) As Byte()
         Try
             Dim count As Integer = Math.Min(BasePort.BytesToRead, MaxBytes)
+            ' Read waits for data when none is there.
+            If count <= 0 Then Return New Byte() {}
             Dim buffer(count - 1) As Byte
             count = BasePort.Read(buffer, 0, count)
             ReDim Preserve buffer(count - 1)
