@@ -274,7 +274,6 @@ Partial Class FormSearch
         Me.butConnect.TabIndex = 6
         Me.butConnect.Text = "Connect"
         Me.butConnect.UseVisualStyleBackColor = True
-        Me.butConnect.Visible = False
         '
         'tabLog
         '

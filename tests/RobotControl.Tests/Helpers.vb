@@ -54,6 +54,26 @@ Friend Module UI
     End Function
 
     ''' <summary>
+    ''' Runs an action that shows a modal dialog; meanwhile the script runs at every tick of the
+    ''' dialog's message loop until it returns True.
+    ''' </summary>
+    Sub WhileModal(script As Func(Of Boolean), action As Action)
+        Dim done = False
+        Dim ticker As New Timer With {.Interval = 100}
+        AddHandler ticker.Tick, Sub()
+                                    If Not done Then done = script()
+                                End Sub
+        ticker.Start()
+        Try
+            action()
+        Finally
+            ticker.Stop()
+            ticker.Dispose()
+        End Try
+        Assert.True(done, "the dialog's script did not finish")
+    End Sub
+
+    ''' <summary>
     ''' The station stand-ins' program (built by stubs/run.sh, which runs the tests).
     ''' </summary>
     ReadOnly Property StationStub As String
@@ -115,6 +135,9 @@ Friend Class StationStandIn
         StopStation()
         If Not m_Socat.HasExited Then m_Socat.Kill()
         m_Socat.WaitForExit()
+        ' Killed, socat leaves its links behind, and a new pair may reuse their ptys.
+        IO.File.Delete(Port)
+        IO.File.Delete(m_End)
     End Sub
 
 End Class

@@ -1,0 +1,109 @@
+''' <summary>
+''' Discover Connected Stations: FormSearch over the stand-in ports, and the main window connecting
+''' to the station picked there.
+''' </summary>
+Public Class SearchTests
+    Implements IDisposable
+
+    Private ReadOnly form As New FormTestLibrary
+
+    Public Sub New()
+        form.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        form.Close()
+        form.Dispose()
+    End Sub
+
+    Private Shared Function Rows(dialog As FormSearch) As List(Of String)
+        Return dialog.ds.Tables("Stations").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("COM"), r("Model"), r("Addresses"), r("PCAddress"), r("StationAddress"))).ToList()
+    End Function
+
+    ''' <summary>
+    ''' Opens the search from the main window, searches every port once, and connects to the only
+    ''' row found, with the Connect button or a double click (or closes the dialog when there is not
+    ''' exactly one); returns the rows found.
+    ''' </summary>
+    Private Function SearchAndConnect(Optional byDoubleClick As Boolean = False) As List(Of String)
+        Dim stage = 0
+        Dim found As List(Of String) = Nothing
+        WhileModal(Function()
+                       Dim dialog = Application.OpenForms.OfType(Of FormSearch).FirstOrDefault()
+                       If dialog Is Nothing OrElse Not dialog.Visible Then Return False
+                       If stage = 0 Then
+                           dialog.butSearch.PerformClick()
+                           stage = 1
+                       ElseIf dialog.status1.Text = "Action: Stopped Search" Then
+                           found = Rows(dialog)
+                           If found.Count = 1 Then
+                               dialog.gridStations.Rows(0).Selected = True
+                               If byDoubleClick Then
+                                   GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog.gridStations, {New DataGridViewCellEventArgs(1, 0)})
+                               Else
+                                   dialog.butConnect.PerformClick()
+                               End If
+                           Else
+                               dialog.Close()
+                           End If
+                           Return True
+                       End If
+                       Return False
+                   End Function, Sub() form.butSearchStations.PerformClick())
+        Return found
+    End Function
+
+    <Fact>
+    Sub StationWithoutAddresses_IsListedOnceAndConnectUsesItsPort()
+        Using station As New StationStandIn("/dev/ttyUSB0", "--model SD4")
+            Assert.Equal({"/dev/ttyUSB0|SD4|False||"}, SearchAndConnect())
+            Assert.Equal("/dev/ttyUSB0", form.cbSerialPorts.Text)
+            Assert.False(CType(form.panelPortConfig.Controls(0), ControlPortConfig).WithAddresses)
+            Assert.Equal("Disconnect", form.ButConnect.Text)
+            Assert.True(WaitUntil(Function() form.labStationModel.Text = "SD4", 5))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub StationAtAnAddress_IsListedWithItAndConnectSetsTheAddresses()
+        Using station As New StationStandIn("/dev/ttyUSB1", "--model FA1 --address 7")
+            Assert.Equal({"/dev/ttyUSB1|FA1|True|0|7"}, SearchAndConnect(byDoubleClick:=True))
+            Dim panel = CType(form.panelPortConfig.Controls(0), ControlPortConfig)
+            Assert.True(panel.WithAddresses)
+            Assert.Equal(0, panel.LocalAddress)
+            Assert.Equal(7, panel.StationAddress)
+            Assert.True(WaitUntil(Function() form.labStationModel.Text = "FA1", 5))
+        End Using
+    End Sub
+
+    <Fact>
+    Sub NoStation_EndsWithAnEmptyGridAndStopSearchStopsIt()
+        Using pair As New StationStandIn("/dev/ttyUSB0")
+            Dim dialog As New FormSearch
+            dialog.Show()
+            Try
+                dialog.butSearch.PerformClick()
+                Assert.True(WaitUntil(Function() dialog.status1.Text = "Action: Stopped Search", 60))
+                Assert.Empty(Rows(dialog))
+                Assert.Contains("Action: Searching port: /dev/ttyUSB0 Protocol: Addresses Target Address: 99", dialog.tbLog.Text)
+
+                dialog.TabControl1.SelectedTab = dialog.tabLog
+                dialog.butClearLog.PerformClick()
+                Assert.Equal("", dialog.tbLog.Text)
+                dialog.TabControl1.SelectedTab = dialog.tabSearch
+                dialog.butSearch.PerformClick()
+                Assert.True(WaitUntil(Function() dialog.status1.Text.StartsWith("Action: Searching port"), 5))
+                dialog.butStopSearch.PerformClick()
+                Assert.Equal("Action: Stopped Search", dialog.status1.Text)
+                Dim logged = dialog.tbLog.Text
+                Pump(1)
+                Assert.Equal(logged, dialog.tbLog.Text)
+            Finally
+                dialog.Close()
+                dialog.Dispose()
+            End Try
+        End Using
+    End Sub
+
+End Class
