@@ -390,7 +390,7 @@ Partial Class FormTestLibrary
         Me.butSendDataToSniffer.TabIndex = 40
         Me.butSendDataToSniffer.Text = "Send Not Valid Data to Sniffer"
         Me.butSendDataToSniffer.UseVisualStyleBackColor = True
-        Me.butSendDataToSniffer.Visible = False
+        Me.butSendDataToSniffer.Enabled = False
         '
         'FormTestLibrary
         '

@@ -143,10 +143,11 @@ Public Class ConnectionTests
                 expected.Add(order.Value)
             Else
                 For port = 1 To 2
+                    Dim code = order.Value & port
                     If order.Type.Contains("y") Then
-                        expected.AddRange(Enumerable.Range(1, 6).Select(Function(tool) order.Value & port & tool))
+                        expected.AddRange(Enumerable.Range(1, 6).Select(Function(tool) code & tool))
                     Else
-                        expected.Add(order.Value & port)
+                        expected.Add(code)
                     End If
                 Next
             End If

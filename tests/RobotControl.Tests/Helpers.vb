@@ -86,7 +86,8 @@ End Module
 
 ''' <summary>
 ''' One station stand-in on a new pseudo-terminal pair: the program's end is the given port name
-''' (/dev/ttyUSBn, in the private /dev that stubs/run.sh gives the tests).
+''' (/dev/ttyUSBn, in the private /dev that stubs/run.sh gives the tests), the station's end a
+''' temporary name or the one given (then the pair links two ports, as a cable does).
 ''' </summary>
 Friend Class StationStandIn
     Implements IDisposable
@@ -96,9 +97,9 @@ Friend Class StationStandIn
     Private ReadOnly m_End As String
     Public ReadOnly Port As String
 
-    Public Sub New(port As String, Optional stationArgs As String = Nothing)
+    Public Sub New(port As String, Optional stationArgs As String = Nothing, Optional stationEnd As String = Nothing)
         Me.Port = port
-        m_End = IO.Path.Combine(IO.Path.GetTempPath(), "station-" & Guid.NewGuid().ToString("N"))
+        m_End = If(stationEnd, IO.Path.Combine(IO.Path.GetTempPath(), "station-" & Guid.NewGuid().ToString("N")))
         m_Socat = Process.Start(New ProcessStartInfo("socat", "pty,link=" & port & ",raw,echo=0 pty,link=" & m_End & ",raw,echo=0") With {.UseShellExecute = False})
         If Not WaitUntil(Function() IO.File.Exists(port) AndAlso IO.File.Exists(m_End), 5) Then Throw New InvalidOperationException("socat made no " & port)
         If stationArgs IsNot Nothing Then StartStation(stationArgs)
