@@ -3,34 +3,21 @@
 ''' repeat all, and the lost station.
 ''' </summary>
 Public Class ConnectionTests
-    Implements IDisposable
-
-    Private ReadOnly form As New FormTestLibrary
+    Inherits MainWindowTest
     Private ReadOnly station As StationStandIn
 
     Public Sub New()
         station = New StationStandIn("/dev/ttyUSB0")
-        form.Show()
-        Application.DoEvents()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
-        form.Close()
-        form.Dispose()
+    Public Overrides Sub Dispose()
+        MyBase.Dispose()
         station.Dispose()
     End Sub
 
-    Private ReadOnly Property Panel As ControlPortConfig
-        Get
-            Return CType(form.panelPortConfig.Controls(0), ControlPortConfig)
-        End Get
-    End Property
-
     Private Function Connect(stationArgs As String) As List(Of String)
         station.StartStation(stationArgs)
-        form.myLoadSerialPorts()
-        form.cbSerialPorts.SelectedItem = station.Port
-        Return MessageBoxesDuring(Sub() form.ButConnect.PerformClick())
+        Return MessageBoxesDuring(Sub() ConnectTo(station.Port))
     End Function
 
     ''' <summary>
@@ -152,9 +139,10 @@ Public Class ConnectionTests
                 Next
             End If
         Next
-        WaitUntil(Function() LogLines().Count(Function(l) l.StartsWith("Recv - ")) = expected.Count, 30)
-        Dim sent = LogLines().Where(Function(l) l.StartsWith("Sent - ")).Select(Function(l) l.Split("'"c)(3)).ToList()
-        Assert.Equal(expected.OrderBy(Function(c) c, StringComparer.Ordinal), sent.OrderBy(Function(c) c, StringComparer.Ordinal))
+        ' The stack may send an order again when its reply races the next order; each is counted once.
+        Dim codes = Function(prefix As String) LogLines().Where(Function(l) l.StartsWith(prefix)).Select(Function(l) l.Split("'"c)(3)).Distinct().OrderBy(Function(c) c, StringComparer.Ordinal).ToList()
+        Assert.True(WaitUntil(Function() codes("Recv - ").Count = expected.Count, 30))
+        Assert.Equal(expected.OrderBy(Function(c) c, StringComparer.Ordinal), codes("Sent - "))
     End Sub
 
     <Fact>

@@ -142,3 +142,38 @@ Friend Class StationStandIn
     End Sub
 
 End Class
+
+''' <summary>
+''' A test with the main window open, as the program starts it; closed after the test.
+''' </summary>
+Public MustInherit Class MainWindowTest
+    Implements IDisposable
+
+    Protected ReadOnly form As New FormTestLibrary
+
+    Protected Sub New()
+        form.Show()
+        Application.DoEvents()
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        form.Close()
+        form.Dispose()
+    End Sub
+
+    Protected ReadOnly Property Panel As ControlPortConfig
+        Get
+            Return CType(form.panelPortConfig.Controls(0), ControlPortConfig)
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Picks the port from the list, as the user does, and presses Connect.
+    ''' </summary>
+    Protected Sub ConnectTo(port As String)
+        form.myLoadSerialPorts()
+        form.cbSerialPorts.SelectedItem = port
+        form.ButConnect.PerformClick()
+    End Sub
+
+End Class

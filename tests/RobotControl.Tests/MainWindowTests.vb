@@ -2,19 +2,7 @@
 ''' The main window before any connection: start, command sets and the frame preview.
 ''' </summary>
 Public Class MainWindowTests
-    Implements IDisposable
-
-    Private ReadOnly form As New FormTestLibrary
-
-    Public Sub New()
-        form.Show()
-        Application.DoEvents()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        form.Close()
-        form.Dispose()
-    End Sub
+    Inherits MainWindowTest
 
     Private Function Orders() As List(Of String)
         Return form.lbLogOrders.Items.Cast(Of COrders.cValueText).Select(Function(o) o.Value).ToList()
@@ -75,10 +63,9 @@ Public Class MainWindowTests
 
     <Fact>
     Sub Preview_WithAddressesShowsTheFourAddressDigits()
-        Dim panel = CType(form.panelPortConfig.Controls(0), ControlPortConfig)
-        panel.WithAddresses = True
-        panel.LocalAddress = 0
-        panel.StationAddress = 5
+        Panel.WithAddresses = True
+        Panel.LocalAddress = 0
+        Panel.StationAddress = 5
         form.cbCommands.SelectedIndex = 1
         form.lbLogOrders.SelectedValue = "SMN"
         form.butLogRead.PerformClick()

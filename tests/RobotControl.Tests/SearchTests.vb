@@ -3,19 +3,7 @@
 ''' to the station picked there.
 ''' </summary>
 Public Class SearchTests
-    Implements IDisposable
-
-    Private ReadOnly form As New FormTestLibrary
-
-    Public Sub New()
-        form.Show()
-        Application.DoEvents()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        form.Close()
-        form.Dispose()
-    End Sub
+    Inherits MainWindowTest
 
     Private Shared Function Rows(dialog As FormSearch) As List(Of String)
         Return dialog.ds.Tables("Stations").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("COM"), r("Model"), r("Addresses"), r("PCAddress"), r("StationAddress"))).ToList()
@@ -59,7 +47,7 @@ Public Class SearchTests
         Using station As New StationStandIn("/dev/ttyUSB0", "--model SD4")
             Assert.Equal({"/dev/ttyUSB0|SD4|False||"}, SearchAndConnect())
             Assert.Equal("/dev/ttyUSB0", form.cbSerialPorts.Text)
-            Assert.False(CType(form.panelPortConfig.Controls(0), ControlPortConfig).WithAddresses)
+            Assert.False(Panel.WithAddresses)
             Assert.Equal("Disconnect", form.ButConnect.Text)
             Assert.True(WaitUntil(Function() form.labStationModel.Text = "SD4", 5))
         End Using
@@ -69,10 +57,9 @@ Public Class SearchTests
     Sub StationAtAnAddress_IsListedWithItAndConnectSetsTheAddresses()
         Using station As New StationStandIn("/dev/ttyUSB1", "--model FA1 --address 7")
             Assert.Equal({"/dev/ttyUSB1|FA1|True|0|7"}, SearchAndConnect(byDoubleClick:=True))
-            Dim panel = CType(form.panelPortConfig.Controls(0), ControlPortConfig)
-            Assert.True(panel.WithAddresses)
-            Assert.Equal(0, panel.LocalAddress)
-            Assert.Equal(7, panel.StationAddress)
+            Assert.True(Panel.WithAddresses)
+            Assert.Equal(0, Panel.LocalAddress)
+            Assert.Equal(7, Panel.StationAddress)
             Assert.True(WaitUntil(Function() form.labStationModel.Text = "FA1", 5))
         End Using
     End Sub

@@ -6,30 +6,22 @@ Imports RobotSnifferDLL
 ''' FormPortConfig.
 ''' </summary>
 Public Class SnifferTests
-    Implements IDisposable
+    Inherits MainWindowTest
 
-    Private ReadOnly main As New FormTestLibrary
-
-    Public Sub New()
-        main.Show()
-        Application.DoEvents()
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         ' Disposing, not closing (which only hides), also stops the sniffer's port detection.
-        For Each form In Application.OpenForms.OfType(Of FormSniffer).ToList()
-            form.Dispose()
+        For Each window In Application.OpenForms.OfType(Of FormSniffer).ToList()
+            window.Dispose()
         Next
-        main.Close()
-        main.Dispose()
+        MyBase.Dispose()
     End Sub
 
     Private Shared Function SnifferWindow() As FormSniffer
         Return Application.OpenForms.OfType(Of FormSniffer).Single(Function(f) f.Visible)
     End Function
 
-    Private Shared Function Log(form As FormSniffer, Optional name As String = "rtbColors") As RichTextBox
-        Return CType(form.panelLog.Controls(name), RichTextBox)
+    Private Shared Function Log(window As FormSniffer, Optional name As String = "rtbColors") As RichTextBox
+        Return CType(window.panelLog.Controls(name), RichTextBox)
     End Function
 
     Private Shared Sub Pick(combo As ComboBox, port As String)
@@ -37,41 +29,46 @@ Public Class SnifferTests
         combo.SelectedItem = port
     End Sub
 
-    Private Sub ConnectMain(port As String)
-        main.myLoadSerialPorts()
-        main.cbSerialPorts.SelectedItem = port
-        main.ButConnect.PerformClick()
-    End Sub
+    ''' <summary>
+    ''' Opens a sniffer through clsSniffer, as the library's caller does, with the ports picked.
+    ''' </summary>
+    Private Shared Function OpenSniffer(Optional port1 As String = Nothing, Optional port2 As String = Nothing) As FormSniffer
+        Dim sniffer As New clsSniffer
+        sniffer.Show(False)
+        Dim window = SnifferWindow()
+        If port1 IsNot Nothing Then Pick(window.cbSerialPort1, port1)
+        If port2 IsNot Nothing Then Pick(window.cbSerialPort2, port2)
+        Return window
+    End Function
 
     <Fact>
     Sub TestFeed_PreviewFramesAndNotValidDataAreShownDecoded()
-        main.butSniffer.PerformClick()
-        Dim form = SnifferWindow()
-        main.cbCommands.SelectedIndex = 1
-        main.lbLogOrders.SelectedValue = "SMN"
-        main.butLogRead.PerformClick()
-        form.rbShowRawInByte.Checked = True
-        main.butLogRead.PerformClick()
-        main.butSendDataToSniffer.PerformClick()
-        Dim text = Log(form).Text
+        form.butSniffer.PerformClick()
+        Dim window = SnifferWindow()
+        form.cbCommands.SelectedIndex = 1
+        form.lbLogOrders.SelectedValue = "SMN"
+        form.butLogRead.PerformClick()
+        window.rbShowRawInByte.Checked = True
+        form.butLogRead.PerformClick()
+        form.butSendDataToSniffer.PerformClick()
+        Dim text = Log(window).Text
         Assert.Contains(vbCrLf & "Sent:[", text)
         Assert.Contains("02-52-53 4D 4E-03-03" & vbCrLf & "[STX]-[R]-[SMN]-[ETX]-[BCC]", text)
         Assert.Contains("2-82-83 77 78-3-3" & vbCrLf & "[STX]-[R]-[SMN]-[ETX]-[BCC]", text)
         Assert.Contains("Data cannot be decoded: " & String.Join(" ", Enumerable.Range(48, 16)), text)
-        Assert.Equal(text, Log(form, "rtbPlain").Text)
+        Assert.Equal(text, Log(window, "rtbPlain").Text)
     End Sub
 
     <Fact>
     Sub TestFeed_ConnectedFramesBothWaysWithAddresses()
         Using station As New StationStandIn("/dev/ttyUSB0", "--model SD2 --address 5")
-            Dim panel = CType(main.panelPortConfig.Controls(0), RobotControl.ControlPortConfig)
-            panel.WithAddresses = True
-            panel.StationAddress = 5
-            main.butSniffer.PerformClick()
-            Dim form = SnifferWindow()
-            ConnectMain(station.Port)
-            Assert.True(WaitUntil(Function() Log(form).Text.Contains("[SD2  ]-[ETX]-[BCC]"), 5))
-            Dim text = Log(form).Text
+            Panel.WithAddresses = True
+            Panel.StationAddress = 5
+            form.butSniffer.PerformClick()
+            Dim window = SnifferWindow()
+            ConnectTo(station.Port)
+            Assert.True(WaitUntil(Function() Log(window).Text.Contains("[SD2  ]-[ETX]-[BCC]"), 5))
+            Dim text = Log(window).Text
             Assert.Contains("02-30 30-30 35-52-53 4D 4E-03-06" & vbCrLf & "[STX]-[00]-[05]-[R]-[SMN]-[ETX]-[BCC]", text)
             Assert.Contains(vbCrLf & "Recv:[", text)
             Assert.Contains("[STX]-[05]-[00]-[A]-[SMN]-[SD2  ]-[ETX]-[BCC]", text)
@@ -94,32 +91,30 @@ Public Class SnifferTests
     Sub Sniffing_RelaysBetweenTheTwoPortsAndStops()
         Using cable As New StationStandIn("/dev/ttyUSB0", stationEnd:="/dev/ttyUSB1"),
               station As New StationStandIn("/dev/ttyUSB2", "--model SD2")
-            Dim sniffer As New clsSniffer
-            sniffer.Show(False)
-            Dim form = SnifferWindow()
-            Assert.Equal({"Select ports"}, MessageBoxesDuring(Sub() form.butStart.PerformClick()))
-            Pick(form.cbSerialPort1, "/dev/ttyUSB1")
-            Pick(form.cbSerialPort2, "/dev/ttyUSB2")
-            form.cbRelay.Checked = True
-            form.butStart.PerformClick()
-            Assert.Equal("Sniffer: Active", form.labSnifferStatus.Text)
-            ConnectMain("/dev/ttyUSB0")
-            Assert.True(WaitUntil(Function() main.labStationModel.Text = "SD2", 5))
+            Dim window = OpenSniffer()
+            Assert.Equal({"Select ports"}, MessageBoxesDuring(Sub() window.butStart.PerformClick()))
+            Pick(window.cbSerialPort1, "/dev/ttyUSB1")
+            Pick(window.cbSerialPort2, "/dev/ttyUSB2")
+            window.cbRelay.Checked = True
+            window.butStart.PerformClick()
+            Assert.Equal("Sniffer: Active", window.labSnifferStatus.Text)
+            ConnectTo("/dev/ttyUSB0")
+            Assert.True(WaitUntil(Function() form.labStationModel.Text = "SD2", 5))
             Pump(0.3)
-            Dim text = Log(form).Text
+            Dim text = Log(window).Text
             Assert.Contains("/dev/ttyUSB1[", text)
             Assert.Contains("[STX]-[R]-[SMN]-[ETX]-[BCC]", text)
             Assert.Contains("/dev/ttyUSB2[", text)
             Assert.Contains("[STX]-[A]-[SMN]-[SD2  ]-[ETX]-[BCC]", text)
 
-            form.butStop.PerformClick()
-            Assert.Equal("Sniffer: Inactive", form.labSnifferStatus.Text)
-            Assert.EndsWith("Stop Sniffer", Log(form).Text)
-            main.lbLogOrders.SelectedValue = "SMN"
-            main.butLogRead.PerformClick()
+            window.butStop.PerformClick()
+            Assert.Equal("Sniffer: Inactive", window.labSnifferStatus.Text)
+            Assert.EndsWith("Stop Sniffer", Log(window).Text)
+            form.lbLogOrders.SelectedValue = "SMN"
+            form.butLogRead.PerformClick()
             Pump(1)
-            Assert.EndsWith("Stop Sniffer", Log(form).Text)
-            Assert.Equal(1, main.TextBox1.Text.Split({"Recv - "}, StringSplitOptions.None).Length - 1)
+            Assert.EndsWith("Stop Sniffer", Log(window).Text)
+            Assert.Equal(1, form.TextBox1.Text.Split({"Recv - "}, StringSplitOptions.None).Length - 1)
         End Using
     End Sub
 
@@ -127,32 +122,26 @@ Public Class SnifferTests
     Sub Sniffing_WithoutRelayNothingPasses()
         Using cable As New StationStandIn("/dev/ttyUSB0", stationEnd:="/dev/ttyUSB1"),
               station As New StationStandIn("/dev/ttyUSB2", "--model SD2")
-            Dim sniffer As New clsSniffer
-            sniffer.Show(False)
-            Dim form = SnifferWindow()
-            Pick(form.cbSerialPort1, "/dev/ttyUSB1")
-            Pick(form.cbSerialPort2, "/dev/ttyUSB2")
-            form.butStart.PerformClick()
-            ConnectMain("/dev/ttyUSB0")
-            Assert.True(WaitUntil(Function() Log(form).Text.Contains("[STX]-[R]-[SMN]-[ETX]-[BCC]"), 5))
+            Dim window = OpenSniffer("/dev/ttyUSB1", "/dev/ttyUSB2")
+            window.butStart.PerformClick()
+            ConnectTo("/dev/ttyUSB0")
+            Assert.True(WaitUntil(Function() Log(window).Text.Contains("[STX]-[R]-[SMN]-[ETX]-[BCC]"), 5))
             Pump(1)
-            Assert.DoesNotContain("/dev/ttyUSB2[", Log(form).Text)
-            Assert.Equal("", main.labStationModel.Text)
-            main.ButConnect.PerformClick()
+            Assert.DoesNotContain("/dev/ttyUSB2[", Log(window).Text)
+            Assert.Equal("", form.labStationModel.Text)
+            form.ButConnect.PerformClick()
         End Using
     End Sub
 
     <Fact>
     Sub Detection_IgnoresPortsAlreadyThereAndFillsBothWithNewOnes()
         Using before As New StationStandIn("/dev/ttyUSB0")
-            Dim sniffer As New clsSniffer
-            sniffer.Show(False)
-            Dim form = SnifferWindow()
+            Dim window = OpenSniffer()
             Pump(1.5)
-            Assert.Equal("", form.cbSerialPort1.Text)
+            Assert.Equal("", window.cbSerialPort1.Text)
             Using first As New StationStandIn("/dev/ttyUSB1"), second As New StationStandIn("/dev/ttyUSB2")
-                Assert.True(WaitUntil(Function() form.cbSerialPort1.Text <> "" AndAlso form.cbSerialPort2.Text <> "", 5))
-                Assert.Equal({"/dev/ttyUSB1", "/dev/ttyUSB2"}, {form.cbSerialPort1.Text, form.cbSerialPort2.Text}.OrderBy(Function(p) p))
+                Assert.True(WaitUntil(Function() window.cbSerialPort1.Text <> "" AndAlso window.cbSerialPort2.Text <> "", 5))
+                Assert.Equal({"/dev/ttyUSB1", "/dev/ttyUSB2"}, {window.cbSerialPort1.Text, window.cbSerialPort2.Text}.OrderBy(Function(p) p))
             End Using
         End Using
     End Sub
@@ -161,41 +150,37 @@ Public Class SnifferTests
     Sub LogTools_ViewSwitchCopyClearAndHideNotValidData()
         Dim sniffer As New clsSniffer
         sniffer.Show(True)
-        Dim form = SnifferWindow()
+        Dim window = SnifferWindow()
         Dim notValid As Byte() = {48, 49, 50}
         sniffer.Test_DataReceived("Sent:", notValid)
-        Assert.Contains("Data cannot be decoded: 48 49 50", Log(form).Text)
+        Assert.Contains("Data cannot be decoded: 48 49 50", Log(window).Text)
 
-        form.cbLogWithColors.Checked = False
-        Assert.False(Log(form).Visible)
-        Assert.True(Log(form, "rtbPlain").Visible)
-        form.cbLogWithColors.Checked = True
-        Assert.True(Log(form).Visible)
+        window.cbLogWithColors.Checked = False
+        Assert.False(Log(window).Visible)
+        Assert.True(Log(window, "rtbPlain").Visible)
+        window.cbLogWithColors.Checked = True
+        Assert.True(Log(window).Visible)
 
-        form.butCopyLog.PerformClick()
-        Assert.Equal(Log(form).Text, Clipboard.GetText())
+        window.butCopyLog.PerformClick()
+        Assert.Equal(Log(window).Text, Clipboard.GetText())
 
-        form.butClearLog.PerformClick()
-        Assert.Equal("", Log(form).Text)
-        Assert.Equal("", Log(form, "rtbPlain").Text)
+        window.butClearLog.PerformClick()
+        Assert.Equal("", Log(window).Text)
+        Assert.Equal("", Log(window, "rtbPlain").Text)
 
-        form.cbShowNotValidData.Checked = False
+        window.cbShowNotValidData.Checked = False
         sniffer.Test_DataReceived("Sent:", notValid)
-        Assert.Equal("", Log(form).Text)
+        Assert.Equal("", Log(window).Text)
     End Sub
 
     <Fact>
     Sub Settings_SnifferPortSettingsAreKeptForTheNextSniffer()
-        Dim first As New clsSniffer
-        first.Show(False)
-        Dim form = SnifferWindow()
-        CType(form.panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).cbPort_BaudRate.SelectedItem = "9600"
-        form.Close()
+        Dim window = OpenSniffer()
+        CType(window.panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).cbPort_BaudRate.SelectedItem = "9600"
+        window.Close()
         ' As a new process would: the settings are read again from their file.
         RobotSnifferDLL.My.MySettings.Default.Reload()
-        Dim second As New clsSniffer
-        second.Show(False)
-        Assert.Equal(9600, CType(SnifferWindow().panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).PortConfig.BaudRate)
+        Assert.Equal(9600, CType(OpenSniffer().panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).PortConfig.BaudRate)
     End Sub
 
     <Fact>
