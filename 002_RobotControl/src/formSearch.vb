@@ -35,17 +35,15 @@ Public Class FormSearch
     End Sub
 
     Private Sub FormSearch_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
-        ' Closing is cancelled and the form is only hidden, so the same instance can be shown
-        ' again. Any running search is stopped and the searcher dropped, and Load does not run
-        ' again on a later Show.
-        e.Cancel = True
+        ' Shown with ShowDialog, the form is only hidden when it closes, so the same instance can
+        ' be shown again. (Cancelling the close and hiding it instead leaves the owner disabled
+        ' under Mono.) Any running search is stopped and the searcher dropped.
         If m_searcher IsNot Nothing Then
             If m_searcher.isSearching() Then
                 m_searcher.StopSearch()
             End If
         End If
         m_searcher = Nothing
-        Me.Hide()
     End Sub
 
     Private Sub butSearch_Click(sender As Object, e As EventArgs) Handles butSearch.Click

@@ -46,6 +46,7 @@ Public Class SearchTests
     Sub StationWithoutAddresses_IsListedOnceAndConnectUsesItsPort()
         Using station As New StationStandIn("/dev/ttyUSB0", "--model SD4")
             Assert.Equal({"/dev/ttyUSB0|SD4|False||"}, SearchAndConnect())
+            Assert.True(form.Enabled)
             Assert.Equal("/dev/ttyUSB0", form.cbSerialPorts.Text)
             Assert.False(Panel.WithAddresses)
             Assert.Equal("Disconnect", form.ButConnect.Text)
