@@ -849,9 +849,16 @@ Public Class FormSniffer
 
     ''' <summary>
     ''' The lock keeps concurrent test feeds from using the shared decoder and FIFO at the same
-    ''' time. Unlike the port handlers, this path does not move the work to the UI thread.
+    ''' time. Like the port handlers, a call from another thread is passed to the UI thread (without
+    ''' waiting for it), so only that thread touches the logs.
     ''' </summary>
     Public Sub TestSniffer_DataReceived(ByVal sCOM As String, ByRef Data() As Byte)
+
+        If Me.InvokeRequired Then
+            Dim DataCopy() As Byte = Data
+            Me.BeginInvoke(New MethodInvoker(Sub() TestSniffer_DataReceived(sCOM, DataCopy)))
+            Exit Sub
+        End If
 
         SyncLock LockReceived
 

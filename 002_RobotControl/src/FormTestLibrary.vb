@@ -71,8 +71,8 @@ Public Class FormTestLibrary
     Private Sub FormTestLibrary_Load(sender As Object, e As EventArgs) Handles MyBase.Load
 
         ' The stack events handled below (SentLowLevel, ReceivedResponseLowLevel, ErrorSerialPort)
-        ' write to controls directly. With this check off, control access from a non-UI thread is
-        ' not checked and does not throw.
+        ' are handed to the UI thread before they touch a control. With this check off, control
+        ' access from a non-UI thread is not checked and does not throw.
         Windows.Forms.Control.CheckForIllegalCrossThreadCalls = False
 
 
@@ -183,7 +183,8 @@ Public Class FormTestLibrary
 
         lbLogOrders.DataSource = Nothing
 
-        listOrders.Clear()
+        ' A new list is bound: Mono's ListBox would restore the old position of the emptied one.
+        listOrders = New List(Of COrders.cValueText)
 
         ' Orders stays Nothing until a model has been loaded once.
         If Orders IsNot Nothing Then
@@ -909,6 +910,13 @@ Public Class FormTestLibrary
 
     Private Sub Stack_apl_MILEVIA_Int_SentLowLevel(ByVal RawFrame As Byte(), ByVal Target As Byte, ByVal ControlHeader As Byte, ByVal ControlCode As Byte(), ByVal Datos As Byte()) Handles oStackApl.SentLowLevel
 
+        ' The stack raises its events on its own threads; each handler runs again on the UI thread,
+        ' without waiting for it (see LogAdd), so only that thread touches the controls.
+        If InvokeRequired Then
+            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.SentLowLevelEventHandler(AddressOf Stack_apl_MILEVIA_Int_SentLowLevel), RawFrame, Target, ControlHeader, ControlCode, Datos)
+            Exit Sub
+        End If
+
         Dim Data As String = ""
         Dim sRaw As String = ""
         Dim sText As String
@@ -940,6 +948,11 @@ Public Class FormTestLibrary
     End Sub
 
     Private Sub Stack_apl_MILEVIA_Int_ReceivedResponseLowLevel(ByVal bOk As Boolean, ByVal RawFrame As Byte(), ByVal Origen As Byte, ByVal ControlHeader As Byte, ByVal ControlCode As Byte(), ByVal Datos As Byte()) Handles oStackApl.ReceivedResponseLowLevel
+
+        If InvokeRequired Then
+            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.ReceivedResponseLowLevelEventHandler(AddressOf Stack_apl_MILEVIA_Int_ReceivedResponseLowLevel), bOk, RawFrame, Origen, ControlHeader, ControlCode, Datos)
+            Exit Sub
+        End If
 
         Dim sRaw As String = ""
 
@@ -994,6 +1007,11 @@ Public Class FormTestLibrary
     ''' TIME_OUT, ERROR_DLL and ERROR_PHL close the connection. Other error types are only logged.
     ''' </summary>
     Private Sub errorserialport(ByVal Tipo As rs232_Th_Stack_apl_MILEVIA.EnumConnectError, ByVal sMessage As String) Handles oStackApl.ErrorSerialPort
+
+        If InvokeRequired Then
+            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.ErrorSerialPortEventHandler(AddressOf errorserialport), Tipo, sMessage)
+            Exit Sub
+        End If
 
         Me.Cursor = Cursors.Default
 

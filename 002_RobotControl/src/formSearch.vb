@@ -220,8 +220,9 @@ Public Class FormSearch
     End Sub
 
     Private Sub Connect()
-        ' MultiSelect is off with full-row selection, so at most one row is selected.
-        Dim rowView As DataGridViewRow = gridStations.SelectedRows(0)
+        ' MultiSelect is off with full-row selection, so at most one row is selected. With none
+        ' (Mono's grid selects no row by itself) the first row is the one, as on Windows.
+        Dim rowView As DataGridViewRow = If(gridStations.SelectedRows.Count > 0, gridStations.SelectedRows(0), gridStations.Rows(0))
         setDiscoveredStationFromRow(rowView)
         ' Setting DialogResult ends ShowDialog, and the caller then reads
         ' selectedDiscoveredStation.

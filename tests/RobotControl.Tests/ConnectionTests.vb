@@ -21,7 +21,7 @@ Public Class ConnectionTests
     End Function
 
     ''' <summary>
-    ''' The model reply fills the label first, then the orders and tools (on the stack's thread).
+    ''' The model reply fills the label, then the orders and tools.
     ''' </summary>
     Private Sub WaitForModel(model As String)
         Assert.True(WaitUntil(Function() form.labStationModel.Text = model, 5))

@@ -33,6 +33,9 @@ Public Class MainWindowTests
         Assert.Contains("MAF", lists(1))
         Assert.DoesNotContain("MAF", lists(0))
         Assert.Equal(4, lists.Select(Function(l) String.Join(",", l)).Distinct().Count())
+        ' The blank set after another one empties the list.
+        form.cbCommands.SelectedIndex = 0
+        Assert.Empty(Orders())
     End Sub
 
     <Fact>

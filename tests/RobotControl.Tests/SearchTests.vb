@@ -11,8 +11,8 @@ Public Class SearchTests
 
     ''' <summary>
     ''' Opens the search from the main window, searches every port once, and connects to the only
-    ''' row found, with the Connect button or a double click (or closes the dialog when there is not
-    ''' exactly one); returns the rows found.
+    ''' row found, not clicked, with the Connect button or a double click (or closes the dialog when
+    ''' there is not exactly one); returns the rows found.
     ''' </summary>
     Private Function SearchAndConnect(Optional byDoubleClick As Boolean = False) As List(Of String)
         Dim stage = 0
@@ -26,7 +26,6 @@ Public Class SearchTests
                        ElseIf dialog.status1.Text = "Action: Stopped Search" Then
                            found = Rows(dialog)
                            If found.Count = 1 Then
-                               dialog.gridStations.Rows(0).Selected = True
                                If byDoubleClick Then
                                    GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(dialog.gridStations, {New DataGridViewCellEventArgs(1, 0)})
                                Else

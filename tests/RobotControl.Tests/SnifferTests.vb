@@ -60,14 +60,20 @@ Public Class SnifferTests
     End Sub
 
     <Fact>
-    Sub TestFeed_ConnectedFramesBothWaysWithAddresses()
+    Sub TestFeed_ConnectedFramesBothWaysWithAddressesThroughTheUIThread()
         Using station As New StationStandIn("/dev/ttyUSB0", "--model SD2 --address 5")
             Panel.WithAddresses = True
             Panel.StationAddress = 5
             form.butSniffer.PerformClick()
             Dim window = SnifferWindow()
+            ' The frames come on the stack's threads; the controls change on this, the UI thread.
+            Dim threads As New List(Of Integer)
+            Dim record As EventHandler = Sub() threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+            AddHandler form.labStationModel.TextChanged, record
+            AddHandler Log(window).TextChanged, record
             ConnectTo(station.Port)
-            Assert.True(WaitUntil(Function() Log(window).Text.Contains("[SD2  ]-[ETX]-[BCC]"), 5))
+            Assert.True(WaitUntil(Function() Log(window).Text.Contains("[SD2  ]-[ETX]-[BCC]") AndAlso form.labStationModel.Text = "SD2", 5))
+            Assert.All(threads, Sub(id) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, id))
             Dim text = Log(window).Text
             Assert.Contains("02-30 30-30 35-52-53 4D 4E-03-06" & vbCrLf & "[STX]-[00]-[05]-[R]-[SMN]-[ETX]-[BCC]", text)
             Assert.Contains(vbCrLf & "Recv:[", text)
