@@ -158,7 +158,7 @@ Partial Class FormSniffer
         '
         Me.cbRelay.AutoSize = True
         Me.cbRelay.ForeColor = System.Drawing.Color.White
-        Me.cbRelay.Location = New System.Drawing.Point(15, 92)
+        Me.cbRelay.Location = New System.Drawing.Point(140, 92)
         Me.cbRelay.Name = "cbRelay"
         Me.cbRelay.Size = New System.Drawing.Size(53, 17)
         Me.cbRelay.TabIndex = 46
@@ -200,7 +200,6 @@ Partial Class FormSniffer
         Me.cbShowNotValidData.TabIndex = 49
         Me.cbShowNotValidData.Text = "Show Not Decoded Data"
         Me.cbShowNotValidData.UseVisualStyleBackColor = True
-        Me.cbShowNotValidData.Visible = False
         '
         'rbShowRawInByte
         '
@@ -212,7 +211,6 @@ Partial Class FormSniffer
         Me.rbShowRawInByte.TabIndex = 51
         Me.rbShowRawInByte.Text = "Show raw data in ascii decimal codes"
         Me.rbShowRawInByte.UseVisualStyleBackColor = True
-        Me.rbShowRawInByte.Visible = False
         '
         'rbShowRawInHexa
         '
@@ -226,7 +224,6 @@ Partial Class FormSniffer
         Me.rbShowRawInHexa.TabStop = True
         Me.rbShowRawInHexa.Text = "Show raw data in hexadecimal values"
         Me.rbShowRawInHexa.UseVisualStyleBackColor = True
-        Me.rbShowRawInHexa.Visible = False
         '
         'timerDetectCOMs
         '

@@ -134,6 +134,10 @@ Public Class FormSniffer
 
         myLoadSettings()
 
+        ' The ports used last time are picked again, as detection picks a new port.
+        If m_LastPortName1 <> "" Then cbSerialPort1.SelectedIndex = cbSerialPort1.Items.Add(m_LastPortName1)
+        If m_LastPortName2 <> "" Then cbSerialPort2.SelectedIndex = cbSerialPort2.Items.Add(m_LastPortName2)
+
         labSerialPort1.Visible = True
         cbSerialPort1.Visible = True
         labSerialPort2.Visible = True

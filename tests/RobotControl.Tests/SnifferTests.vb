@@ -13,6 +13,8 @@ Public Class SnifferTests
         For Each window In Application.OpenForms.OfType(Of FormSniffer).ToList()
             window.Dispose()
         Next
+        RobotSnifferDLL.My.MySettings.Default.LastPortName1 = ""
+        RobotSnifferDLL.My.MySettings.Default.LastPortName2 = ""
         MyBase.Dispose()
     End Sub
 
@@ -27,6 +29,15 @@ Public Class SnifferTests
     Private Shared Sub Pick(combo As ComboBox, port As String)
         combo.Items.Add(port)
         combo.SelectedItem = port
+    End Sub
+
+    ''' <summary>
+    ''' Clicks a check box or radio button as a user does: it must be visible, enabled and in front.
+    ''' </summary>
+    Private Shared Sub Click(box As ButtonBase)
+        Assert.True(box.Visible AndAlso box.Enabled)
+        Assert.Same(box, box.Parent.GetChildAtPoint(New Drawing.Point(box.Left + box.Width \ 2, box.Top + box.Height \ 2)))
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
     End Sub
 
     ''' <summary>
@@ -48,7 +59,7 @@ Public Class SnifferTests
         form.cbCommands.SelectedIndex = 1
         form.lbLogOrders.SelectedValue = "SMN"
         form.butLogRead.PerformClick()
-        window.rbShowRawInByte.Checked = True
+        Click(window.rbShowRawInByte)
         form.butLogRead.PerformClick()
         form.butSendDataToSniffer.PerformClick()
         Dim text = Log(window).Text
@@ -88,9 +99,14 @@ Public Class SnifferTests
         ' A ST1 00350 and A ST2 00400, each with its BCC, in one read.
         Dim frames As Byte() = {2, 65, 83, 84, 49, 48, 48, 51, 53, 48, 3, 64, 2, 65, 83, 84, 50, 48, 48, 52, 48, 48, 3, 65}
         sniffer.Test_DataReceived("Recv:", frames)
-        Dim text = Log(SnifferWindow()).Text
-        Assert.Contains("[STX]-[A]-[ST1]-[00350]-[ETX]-[BCC]", text)
-        Assert.Contains("[STX]-[A]-[ST2]-[00400]-[ETX]-[BCC]", text)
+        Dim colours = Log(SnifferWindow())
+        Assert.Contains("[STX]-[A]-[ST1]-[00350]-[ETX]-[BCC]", colours.Text)
+        Assert.Contains("[STX]-[A]-[ST2]-[00400]-[ETX]-[BCC]", colours.Text)
+        ' Each field in its colour (black on its own background for COD and DAT), the separators plain.
+        For Each field In {"[ST2]", "[00400]", "-"}
+            colours.Select(colours.Text.LastIndexOf(field), field.Length)
+            Assert.Equal(If(field = "-", Drawing.Color.White, Drawing.Color.Black).ToArgb(), colours.SelectionColor.ToArgb())
+        Next
     End Sub
 
     <Fact>
@@ -101,7 +117,7 @@ Public Class SnifferTests
             Assert.Equal({"Select ports"}, MessageBoxesDuring(Sub() window.butStart.PerformClick()))
             Pick(window.cbSerialPort1, "/dev/ttyUSB1")
             Pick(window.cbSerialPort2, "/dev/ttyUSB2")
-            window.cbRelay.Checked = True
+            Click(window.cbRelay)
             window.butStart.PerformClick()
             Assert.Equal("Sniffer: Active", window.labSnifferStatus.Text)
             ConnectTo("/dev/ttyUSB0")
@@ -174,19 +190,24 @@ Public Class SnifferTests
         Assert.Equal("", Log(window).Text)
         Assert.Equal("", Log(window, "rtbPlain").Text)
 
-        window.cbShowNotValidData.Checked = False
+        Click(window.cbShowNotValidData)
         sniffer.Test_DataReceived("Sent:", notValid)
         Assert.Equal("", Log(window).Text)
+        Click(window.cbShowNotValidData)
+        sniffer.Test_DataReceived("Sent:", notValid)
+        Assert.Contains("Data cannot be decoded: 48 49 50", Log(window).Text)
     End Sub
 
     <Fact>
-    Sub Settings_SnifferPortSettingsAreKeptForTheNextSniffer()
-        Dim window = OpenSniffer()
+    Sub Settings_SnifferPortSettingsAndLastPortsAreKeptForTheNextSniffer()
+        Dim window = OpenSniffer("/dev/ttyUSB3", "/dev/ttyUSB4")
         CType(window.panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).cbPort_BaudRate.SelectedItem = "9600"
         window.Close()
         ' As a new process would: the settings are read again from their file.
         RobotSnifferDLL.My.MySettings.Default.Reload()
-        Assert.Equal(9600, CType(OpenSniffer().panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).PortConfig.BaudRate)
+        window = OpenSniffer()
+        Assert.Equal(9600, CType(window.panelPortConfig.Controls(0), RobotSnifferDLL.ControlPortConfig).PortConfig.BaudRate)
+        Assert.Equal({"/dev/ttyUSB3", "/dev/ttyUSB4"}, {window.cbSerialPort1.Text, window.cbSerialPort2.Text})
     End Sub
 
     <Fact>

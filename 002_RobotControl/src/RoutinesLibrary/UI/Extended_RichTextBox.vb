@@ -38,31 +38,35 @@ Public Class Extended_RichTextBox
     End Sub
 
     Public Sub AppendTextFC(ByVal text As String, ByVal foreColor As Color, Optional ByVal HAlign As HorizontalAlignment = HorizontalAlignment.Left)
-        ' The caret goes to the end so the colour applies only to the appended text, not to
-        ' existing content.
-        SelectionStart = TextLength
-		SelectionColor = foreColor
+        ' The appended text is selected and coloured once it is in: Mono does not give text
+        ' appended at the caret the colour set there. The alignment is set at the caret, at the end,
+        ' and only when it changes: Mono lays out the whole log again for each one set.
+        Dim start As Integer = TextLength
 		AppendText(text)
-		SelectionLength = TextLength - SelectionStart
-		SelectionAlignment = HAlign
+		[Select](start, TextLength - start)
+		SelectionColor = foreColor
+		[Select](TextLength, 0)
+		If SelectionAlignment <> HAlign Then SelectionAlignment = HAlign
 		' Restore the control's colour so text typed or appended later does not inherit it.
 		SelectionColor = Me.ForeColor
 	End Sub
 	Public Sub AppendTextBC(ByVal text As String, ByVal backColor As Color, Optional ByVal HAlign As HorizontalAlignment = HorizontalAlignment.Left)
-        SelectionStart = TextLength
-        SelectionBackColor = backColor
+        Dim start As Integer = TextLength
         AppendText(text)
-        SelectionLength = TextLength - SelectionStart
-        SelectionAlignment = HAlign
+        [Select](start, TextLength - start)
+        SelectionBackColor = backColor
+        [Select](TextLength, 0)
+        If SelectionAlignment <> HAlign Then SelectionAlignment = HAlign
 		SelectionBackColor = Me.BackColor
 	End Sub
 	Public Sub AppendTextFBC(ByVal text As String, ByVal foreColor As Color, ByVal backColor As Color, Optional ByVal HAlign As HorizontalAlignment = HorizontalAlignment.Left)
-        SelectionStart = TextLength
+        Dim start As Integer = TextLength
+        AppendText(text)
+        [Select](start, TextLength - start)
         SelectionColor = foreColor
         SelectionBackColor = backColor
-        AppendText(text)
-        SelectionLength = TextLength - SelectionStart
-        SelectionAlignment = HAlign
+        [Select](TextLength, 0)
+        If SelectionAlignment <> HAlign Then SelectionAlignment = HAlign
 		SelectionColor = Me.ForeColor
 		SelectionBackColor = Me.BackColor
         End Sub
