@@ -99,6 +99,12 @@ Public Class FormTestLibrary
 
     Private Sub loadPortConfigParams()
 
+        ' The port settings the program keeps (saved by FormPortConfig), as FormPortConfig loads
+        ' them: an empty or unreadable list leaves the panel's own values.
+        Try
+            If My.Settings.PortConfig.Count > 0 Then ctrlPortConf.PortConfigSettings = My.Settings.PortConfig
+        Catch ex As Exception
+        End Try
 
     End Sub
 

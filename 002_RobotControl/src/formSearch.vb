@@ -161,8 +161,8 @@ Public Class FormSearch
 
         Dim item As String
         item = "Action: " & sAction
-        ' Only the exact, case-sensitive text "Stopped" hides the searching label.
-        If sAction.Equals("Stopped") Then
+        ' The searcher raises "Stopped Search" when a search ends, by itself or by Stop Search.
+        If sAction.Equals("Stopped Search") Then
             Label1.Visible = False
         End If
 

@@ -22,6 +22,21 @@ Public Class MainWindowTests
     End Sub
 
     <Fact>
+    Sub Start_ThePortPanelLoadsThePortSettingsTheProgramKeeps()
+        Dim settings = RobotControl.My.MySettings.Default
+        Dim kept = settings.PortConfig
+        settings.PortConfig = New Specialized.StringCollection From {"BaudRate=57600"}
+        Try
+            Using window As New FormTestLibrary
+                window.Show()
+                Assert.Equal(57600, CType(window.panelPortConfig.Controls(0), ControlPortConfig).PortConfig.BaudRate)
+            End Using
+        Finally
+            settings.PortConfig = kept
+        End Try
+    End Sub
+
+    <Fact>
     Sub CommandSets_EachLoadsItsOwnOrderList()
         Dim lists As New List(Of List(Of String))
         For i = 1 To 4

@@ -72,6 +72,7 @@ Public Class SearchTests
             Try
                 dialog.butSearch.PerformClick()
                 Assert.True(WaitUntil(Function() dialog.status1.Text = "Action: Stopped Search", 60))
+                Assert.False(dialog.Label1.Visible) ' "Searching...."
                 Assert.Empty(Rows(dialog))
                 Assert.Contains("Action: Searching port: /dev/ttyUSB0 Protocol: Addresses Target Address: 99", dialog.tbLog.Text)
 
