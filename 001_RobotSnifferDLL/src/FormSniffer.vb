@@ -401,8 +401,9 @@ Public Class FormSniffer
 
     Private Function StartSniffer() As Boolean
 
-        Dim Q1 As New System.IO.Ports.SerialPort(cbSerialPort1.Text)
-        Dim Q2 As New System.IO.Ports.SerialPort(cbSerialPort2.Text)
+        ' The names are set in the Try blocks below, which report a name that is not valid.
+        Dim Q1 As New System.IO.Ports.SerialPort()
+        Dim Q2 As New System.IO.Ports.SerialPort()
 
         m_SnifferActive = True
 
@@ -438,15 +439,28 @@ Public Class FormSniffer
         ' Both ports use the same configuration, and both decoders use the same address mode.
         Dim myPortConfig As SerialPortConfig = ctrlPortConf.PortConfig
 
-        ' Params : port, port configuration
-        phl1 = New rs232_Stack_phl(Q1, myPortConfig)
+        ' A second Start without Stop first releases the ports opened by the first one.
+        If phl1 IsNot Nothing Then phl1.Eraser()
+        Try
+            ' Params : port, port configuration
+            phl1 = New rs232_Stack_phl(Q1, myPortConfig)
+        Catch ex As Exception
+            MsgBox("Error in " & labSerialPort1.Text & ": " & ex.Message)
+            Return False
+        End Try
 
         m_frameDataIn1.Reset(ctrlPortConf.WithAddresses)
 
         m_MessagesFIFOIn1.Reset()
 
-        ' Params : port, port configuration
-        phl2 = New rs232_Stack_phl(Q2, myPortConfig)
+        If phl2 IsNot Nothing Then phl2.Eraser()
+        Try
+            ' Params : port, port configuration
+            phl2 = New rs232_Stack_phl(Q2, myPortConfig)
+        Catch ex As Exception
+            MsgBox("Error in " & labSerialPort2.Text & ": " & ex.Message)
+            Return False
+        End Try
 
         m_frameDataIn2.Reset(ctrlPortConf.WithAddresses)
 

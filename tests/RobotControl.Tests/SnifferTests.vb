@@ -140,6 +140,35 @@ Public Class SnifferTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' How many of this process's open files are the given port.
+    ''' </summary>
+    Private Shared Function OpenHandles(port As String) As Integer
+        Dim find = Process.Start(New ProcessStartInfo("sh", "-c ""find -L /proc/" & Process.GetCurrentProcess().Id & "/fd -samefile " & port & " 2>/dev/null | wc -l""") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim count = CInt(find.StandardOutput.ReadToEnd().Trim())
+        find.WaitForExit()
+        Return count
+    End Function
+
+    <Fact>
+    Sub Sniffing_StartTwiceKeepsEachPortOpenOnceAndAPortNotThereIsReported()
+        Using cable As New StationStandIn("/dev/ttyUSB0", stationEnd:="/dev/ttyUSB1"),
+              station As New StationStandIn("/dev/ttyUSB2", "--model SD2")
+            Dim window = OpenSniffer("/dev/ttyUSB1", "/dev/ttyUSB2")
+            window.butStart.PerformClick()
+            window.butStart.PerformClick()
+            Assert.Equal(1, OpenHandles("/dev/ttyUSB1"))
+            window.butStop.PerformClick()
+            Assert.Equal(0, OpenHandles("/dev/ttyUSB1"))
+            Assert.Equal(0, OpenHandles("/dev/ttyUSB2"))
+
+            Pick(window.cbSerialPort1, "/dev/ttyUSB7")
+            Dim boxes = MessageBoxesDuring(Sub() window.butStart.PerformClick())
+            Assert.Single(boxes)
+            Assert.StartsWith("Error in Serial Port 1: ", boxes(0))
+        End Using
+    End Sub
+
     <Fact>
     Sub Sniffing_WithoutRelayNothingPasses()
         Using cable As New StationStandIn("/dev/ttyUSB0", stationEnd:="/dev/ttyUSB1"),
