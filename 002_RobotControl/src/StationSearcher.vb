@@ -250,6 +250,8 @@ Friend Class SearchConnectUSB
                                     StopSearch()
                                     Exit Sub
                                 End If
+                                newStatus = CSearchConnect.StatusConnect.WaitSearch
+                                If m_Timer_Search IsNot Nothing Then m_Timer_Search.Interval = MS_WAIT_SEARCH
                             End If
                         Else
                             ' Open next port in list
@@ -287,6 +289,8 @@ Friend Class SearchConnectUSB
                         If m_Timer_Search IsNot Nothing Then m_Timer_Search.Interval = MS_WAIT_ACK_HS
                         If m_SerialPort_Int IsNot Nothing Then m_SerialPort_Int.Dispose(True)
 
+                        ' A port that cannot be opened or written is left for the next one.
+                        m_IndexPort = m_IndexPort - 1
                         m_SearchingStatus.Reset()
                     End Try
 

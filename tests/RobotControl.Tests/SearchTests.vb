@@ -65,6 +65,27 @@ Public Class SearchTests
     End Sub
 
     <Fact>
+    Sub PortThatCannotBeOpened_IsPassedOverOnEachRepeat()
+        ' A file that is no terminal, listed as a port, fails to open as one.
+        IO.File.WriteAllText("/dev/ttyUSB9", "")
+        Dim searcher As New CSearchManager
+        Dim actions As New List(Of String)
+        AddHandler searcher.Action, Sub(action)
+                                        SyncLock actions
+                                            actions.Add(action)
+                                        End SyncLock
+                                    End Sub
+        Try
+            searcher.StartSearch(2)
+            Assert.True(WaitUntil(Function() actions.Contains("Stopped Search"), 10))
+            Assert.Equal(2, actions.Where(Function(a) a.StartsWith("Searching port: /dev/ttyUSB9 ")).Count())
+        Finally
+            searcher.StopSearch()
+            IO.File.Delete("/dev/ttyUSB9")
+        End Try
+    End Sub
+
+    <Fact>
     Sub NoStation_EndsWithAnEmptyGridAndStopSearchStopsIt()
         Using pair As New StationStandIn("/dev/ttyUSB0")
             Dim dialog As New FormSearch
