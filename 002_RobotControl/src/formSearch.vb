@@ -29,7 +29,11 @@ Public Class FormSearch
 
     Private WithEvents m_searcher As CSearchManager = Nothing
 
-    Private Sub FormSearch_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    ''' <summary>
+    ''' Runs each time the dialog is shown: the same instance is shown again, and Load runs once.
+    ''' </summary>
+    Private Sub FormSearch_Load(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
+        If Not Visible Then Exit Sub
         selectedDiscoveredStation.Reset()
         m_searcher = New CSearchManager
     End Sub
@@ -215,6 +219,8 @@ Public Class FormSearch
             End If
         Catch ex As Exception
             MsgBox("Error in setDiscoveredStationFromRow: " & ex.Message)
+            ' No station is handed on from a row that could not be read.
+            selectedDiscoveredStation.Reset()
             Exit Sub
         End Try
     End Sub

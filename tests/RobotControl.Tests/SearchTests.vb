@@ -65,6 +65,28 @@ Public Class SearchTests
     End Sub
 
     <Fact>
+    Sub OpenedAgain_SearchesAgainAndClosedWithoutAChoiceConnectsNothing()
+        Using station As New StationStandIn("/dev/ttyUSB0", "--model SD4")
+            Assert.Equal({"/dev/ttyUSB0|SD4|False||"}, SearchAndConnect())
+            form.ButConnect.PerformClick()
+            Dim searched = False
+            Dim ticks = 0
+            WhileModal(Function()
+                           Dim dialog = Application.OpenForms.OfType(Of FormSearch).FirstOrDefault()
+                           If dialog Is Nothing OrElse Not dialog.Visible Then Return False
+                           ticks += 1
+                           If ticks = 1 Then dialog.butSearch.PerformClick()
+                           searched = dialog.status1.Text.StartsWith("Action: Searching port")
+                           If Not searched AndAlso ticks < 30 Then Return False
+                           dialog.Close()
+                           Return True
+                       End Function, Sub() form.butSearchStations.PerformClick())
+            Assert.True(searched)
+            Assert.Equal("Connect", form.ButConnect.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Sub PortThatCannotBeOpened_IsPassedOverOnEachRepeat()
         ' A file that is no terminal, listed as a port, fails to open as one.
         IO.File.WriteAllText("/dev/ttyUSB9", "")
