@@ -17,6 +17,7 @@ Public Class COrders
     ''' </summary>
     Public Sub New(ByVal sModel As String)
 
+        m_Model = sModel
         If sModel.Equals("SOLD") Then
             Station_type = eStationType.SOLD
         ElseIf sModel.Equals("SF") Then

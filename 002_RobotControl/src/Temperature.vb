@@ -50,7 +50,7 @@ Friend Class Temperature
         ToFahrenheit = (Me.newPropertyValue \ 5) + 32
         ToFahrenheit = ToFahrenheit \ 10
 
-        If Me.newPropertyValue Mod 10 >= 5 Then ToFahrenheit += 1
+        If ((Me.newPropertyValue \ 5) + 32) Mod 10 >= 5 Then ToFahrenheit += 1
         ToFahrenheit *= 10
     End Function
 

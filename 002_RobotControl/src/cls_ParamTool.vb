@@ -49,6 +49,10 @@ Friend Class cls_ParamTool
     Public Function Clone() As Object Implements ICloneable.Clone
         Dim param As New cls_ParamTool(NumToolIn)
         param.SelectedTemp = CType(Me.SelectedTemp.Clone, Temperature)
+        param.HigherTempAlarm = CType(Me.HigherTempAlarm.Clone, Temperature)
+        param.LowerTempAlarm = CType(Me.LowerTempAlarm.Clone, Temperature)
+        param.TempAlarmHigher_OnOff = Me.TempAlarmHigher_OnOff
+        param.TempAlarmLower_OnOff = Me.TempAlarmLower_OnOff
 
         ' Sized from the source array rather than NumToolIn, so the copy matches the array
         ' actually held. The entries the constructor made are dropped.

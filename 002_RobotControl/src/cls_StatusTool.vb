@@ -48,6 +48,10 @@ Friend Class cls_StatusTool
         ' CopyTo needs the source to fit into the two slots made by the constructor. A longer
         ' source array makes it throw.
         Me.ActualTemp.CopyTo(status.ActualTemp, 0)
+        ' Each reading is copied too, so the two objects never share one.
+        For i = 0 To Me.ActualTemp.Length - 1
+            status.ActualTemp(i) = CType(Me.ActualTemp(i).Clone, Temperature)
+        Next
         Me.Power_x_Mil.CopyTo(status.Power_x_Mil, 0)
         Me.Current_mA.CopyTo(status.Current_mA, 0)
 
@@ -56,6 +60,7 @@ Friend Class cls_StatusTool
         status.Extractor_OnOff = Me.Extractor_OnOff
         status.Desold_OnOff = Me.Desold_OnOff
         status.TimeToSleepHibern = Me.TimeToSleepHibern
+        status.ToolStatus = Me.ToolStatus
 
 
         status.Temp_MOS = CType(Me.Temp_MOS.Clone, Temperature)

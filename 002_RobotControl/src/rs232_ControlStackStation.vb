@@ -103,6 +103,7 @@ Friend Class rs232_ControlStackStation
         If sStation <> "" Then
             GetStationPortsTools(sStation)
             Info_Station.Model = sStation
+            Info_Station.Type = StationType
         Else
             GetStationPortsTools("")
             Info_Station.Model = ""
@@ -865,7 +866,7 @@ Friend Class rs232_ControlStackStation
         Dim Mensaje As New MessageHashtable.Message
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
-        Mensaje.CommandStr = "WST" & CStr(PortNbr)
+        Mensaje.CommandStr = "WEN" & CStr(PortNbr)
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
@@ -900,7 +901,7 @@ Friend Class rs232_ControlStackStation
         Dim Mensaje As New MessageHashtable.Message
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
-        Mensaje.CommandStr = "RSE" & CStr(PortNbr)
+        Mensaje.CommandStr = "RES" & CStr(PortNbr)
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)

@@ -95,6 +95,7 @@ Friend Class StationStandIn
     Private ReadOnly m_Socat As Process
     Private m_Station As Process
     Private ReadOnly m_End As String
+    Private ReadOnly m_Printed As New Text.StringBuilder
     Public ReadOnly Port As String
 
     Public Sub New(port As String, Optional stationArgs As String = Nothing, Optional stationEnd As String = Nothing)
@@ -110,8 +111,25 @@ Friend Class StationStandIn
         ' The stand-in prints its first line once the port is open.
         Dim output = m_Station.StandardOutput
         output.ReadLine()
-        Threading.Tasks.Task.Run(Function() output.ReadToEnd())
+        Threading.Tasks.Task.Run(Sub()
+                                     Dim line = output.ReadLine()
+                                     Do Until line Is Nothing
+                                         SyncLock m_Printed
+                                             m_Printed.AppendLine(line)
+                                         End SyncLock
+                                         line = output.ReadLine()
+                                     Loop
+                                 End Sub)
     End Sub
+
+    ''' <summary>
+    ''' What the station has printed so far: each request and reply.
+    ''' </summary>
+    Public Function Printed() As String
+        SyncLock m_Printed
+            Return m_Printed.ToString()
+        End SyncLock
+    End Function
 
     ''' <summary>
     ''' Writes raw bytes from the station's end, as a station would, each chunk on its own.
