@@ -214,42 +214,47 @@ Friend Class rs232_Stack_apl_MILEVIA
 
         Static NumStreamInt As UInt32
 
-        ' This is a per-instance counter. It wraps from &HFFFFFFFF back to 1 and never yields 0,
-        ' because 0 is the return value for a rejected message. Example sequence: 1, 2, ...,
-        ' 4294967295, 1.
-        If NumStreamInt = &HFFFFFFFFUI Or NumStreamInt = 0 Then
-            NumStreamInt = 1
-        Else
-            NumStreamInt += 1UI
-        End If
+        ' Send runs on the caller's thread, replies and the timers on others: the stream number,
+        ' the queue and the send of its head are taken under the send lock, one thread at a time.
+        SyncLock LockMessagesSend
+
+            ' This is a per-instance counter. It wraps from &HFFFFFFFF back to 1 and never yields 0,
+            ' because 0 is the return value for a rejected message. Example sequence: 1, 2, ...,
+            ' 4294967295, 1.
+            If NumStreamInt = &HFFFFFFFFUI Or NumStreamInt = 0 Then
+                NumStreamInt = 1
+            Else
+                NumStreamInt += 1UI
+            End If
 
 
-        MessageInt.NumStream = NumStreamInt
+            MessageInt.NumStream = NumStreamInt
 
-        MessageInt.ControlHeader = HeaderAndCode(0)
-        Array.Copy(HeaderAndCode, 1, MessageInt.ControlCode, 0, 3)
+            MessageInt.ControlHeader = HeaderAndCode(0)
+            Array.Copy(HeaderAndCode, 1, MessageInt.ControlCode, 0, 3)
 
-        'Se completa la estructura con la informacion del mensaje
-        MessageInt.Device = TargetAddress
-        ' The data is copied so later changes to the caller's array do not alter the queued
-        ' message or its resends.
-        MessageInt.Datos = CType(Datos.Clone, Byte())
+            'Se completa la estructura con la informacion del mensaje
+            MessageInt.Device = TargetAddress
+            ' The data is copied so later changes to the caller's array do not alter the queued
+            ' message or its resends.
+            MessageInt.Datos = CType(Datos.Clone, Byte())
 
 
-        'Mete el mensaje en la cola de mensajes
-        MessagesList.PutMessage(MessageInt)
+            'Mete el mensaje en la cola de mensajes
+            MessagesList.PutMessage(MessageInt)
 
-        ' Only a message that enters an empty queue is sent from here. Later ones are sent from
-        ' dll_DataReceived once the response to the head removes it, so only the head is on the
-        ' wire.
-        If MessagesList.Number = 1 Then
-            'Me ha entrado un mensaje a una lista vacia, lo envio.
-            'Reenvio a cero el contador de reenvios de preguntas
-            CountReTX = MAX_NUM_RETX
-            MessagesSend()
-        End If
+            ' Only a message that enters an empty queue is sent from here. Later ones are sent from
+            ' dll_DataReceived once the response to the head removes it, so only the head is on the
+            ' wire.
+            If MessagesList.Number = 1 Then
+                'Me ha entrado un mensaje a una lista vacia, lo envio.
+                'Reenvio a cero el contador de reenvios de preguntas
+                CountReTX = MAX_NUM_RETX
+                MessagesSend()
+            End If
 
-        Send = MessageInt.NumStream
+            Send = MessageInt.NumStream
+        End SyncLock
 
     End Function
 
@@ -297,6 +302,9 @@ Friend Class rs232_Stack_apl_MILEVIA
         StopCom()
         TimerRepeater.Dispose()
         TimerConnectMaintenance.Dispose()
+
+        ' Dropping the layer below unhooks its events, so no frame reaches this layer any more.
+        dll = Nothing
 
         'Destruir la clase
         Finalize()
@@ -399,18 +407,22 @@ Friend Class rs232_Stack_apl_MILEVIA
         'ha llegado.  Tambien miro que lo haya vomitado el puerto adecuado.
         If Origen = TargetAddress Then
 
-            'Si solo me han entrado Nacks y el de mantenimiento, me lo como 
-            If ResponderGenerico(ControlHeader, ControlCode, Data) Then
+            ' The reply takes its message off the queue and the next is sent under the send lock,
+            ' so a Send on another thread cannot put in between and send the next one twice.
+            SyncLock LockMessagesSend
+                'Si solo me han entrado Nacks y el de mantenimiento, me lo como 
+                If ResponderGenerico(ControlHeader, ControlCode, Data) Then
 
-                'Doy orden de Inicio de reloj de TX porque el MILEVIA tiene
-                'ya un mensaje que enviar
-                'Reenvio a cero el contador de reenvio
-                CountReTX = MAX_NUM_RETX
+                    'Doy orden de Inicio de reloj de TX porque el MILEVIA tiene
+                    'ya un mensaje que enviar
+                    'Reenvio a cero el contador de reenvio
+                    CountReTX = MAX_NUM_RETX
 
-                'me ha entrado un mensaje a una lista vacia, lo envio.
-                MessagesSend()
+                    'me ha entrado un mensaje a una lista vacia, lo envio.
+                    MessagesSend()
 
-            End If
+                End If
+            End SyncLock
 
         End If
 

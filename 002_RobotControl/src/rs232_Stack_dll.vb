@@ -353,7 +353,9 @@ Friend Class rs232_Stack_dll
             'Fires the event for each answer
             For Each MessageRx As FIFO_MessagesRs232.Message In MessageFIFO.GetTable
                 'It something arrived it fires the event
-                If MessageRx.DeviceTarget = LocalAddress Then
+                ' A frame without addresses has no target, so it is for this end, whatever its
+                ' address.
+                If Not WithAddresses OrElse MessageRx.DeviceTarget = LocalAddress Then
                     RaiseEvent DataReceived(MessageRx.DeviceSource, MessageRx.ControlHeader, MessageRx.ControlCode, MessageRx.Datos)
                 End If
             Next

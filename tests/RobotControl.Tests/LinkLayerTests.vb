@@ -29,8 +29,8 @@ Public Class LinkLayerTests
         Return bytes.ToArray()
     End Function
 
-    Private Sub Open(withAddresses As Boolean)
-        stack = New rs232_Stack_dll(port, 0, withAddresses, True)
+    Private Sub Open(withAddresses As Boolean, Optional localAddress As Byte = 0)
+        stack = New rs232_Stack_dll(port, localAddress, withAddresses, True)
         AddHandler stack.DataReceivedLowLevel, AddressOf OnChecked
         AddHandler stack.DataReceived, AddressOf OnReceived
         AddHandler stack.ErrorSerialPort, Sub(kind, message) errors.Add(kind.ToString & ": " & message)
@@ -54,6 +54,14 @@ Public Class LinkLayerTests
         pair.WriteFromStation(Frame("AST100350").Concat(Frame("AST200400")).ToArray())
         Assert.True(WaitUntil(Function() received.Count = 2, 3))
         Assert.Equal({"0 ST1 00350", "0 ST2 00400"}, received)
+    End Sub
+
+    <Fact>
+    Sub WithoutAddresses_FramesReachAnyLocalAddress()
+        Open(False, localAddress:=3)
+        pair.WriteFromStation(Frame("ASMNSD2  "))
+        Assert.True(WaitUntil(Function() received.Count = 1, 3))
+        Assert.Equal("0 SMN SD2  ", received(0))
     End Sub
 
     <Fact>
