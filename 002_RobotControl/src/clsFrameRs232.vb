@@ -679,6 +679,8 @@ Friend Class clsFrameRs232
                                 'añadimos el dato no es valido.
                                 If m_myFrameData.CountElements > 0 Then
                                     byteNotValidDataFrame.AddRange(m_myFrameData.GetArray)
+                                    ' Taken once, not again with each following stray byte.
+                                    m_myFrameData.Reset()
                                 End If
                                 byteNotValidDataFrame.Add(val)
                             End If
@@ -782,7 +784,6 @@ Friend Class clsFrameRs232
                                 If m_myFrameData.CountElements > 0 Then
                                     byteNotValidDataFrame.AddRange(m_myFrameData.GetArray)
                                 End If
-                                byteNotValidDataFrame.Add(val)
                             End If
                         End If
                         m_myFrameData.Reset()
@@ -862,10 +863,11 @@ Friend Class clsFrameRs232
                             StatusIn = EnumEstadoIn.RxStartSTX
                             If bAddNotCheckedDataToFIFO And m_myFrameData.CountElements > 0 Then
                                 'añadimos el dato no es valido.
-                                msg.Reset()
+                                msg = New FIFO_MessagesRs232.Message
                                 ReDim msg.RawData(0 To m_myFrameData.CountElements - 1)
                                 Array.Copy(m_myFrameData.GetArray, msg.RawData, m_myFrameData.CountElements)
                                 msg.bFrameOK = False
+                                MessageFIFO.PutMessage(msg)
                             End If
                             error_count = error_count + 1
                         End If
@@ -878,10 +880,11 @@ Friend Class clsFrameRs232
                             'START DE OTRO DATO 
                             If bAddNotCheckedDataToFIFO And m_myFrameData.CountElements > 0 Then
                                 'añadimos el dato no es valido.
-                                msg.Reset()
+                                msg = New FIFO_MessagesRs232.Message
                                 ReDim msg.RawData(0 To m_myFrameData.CountElements - 1)
                                 Array.Copy(m_myFrameData.GetArray, msg.RawData, m_myFrameData.CountElements)
                                 msg.bFrameOK = False
+                                MessageFIFO.PutMessage(msg)
                             End If
                             error_count = error_count + 1
                             StatusIn = EnumEstadoIn.RxFrame
@@ -927,6 +930,7 @@ Friend Class clsFrameRs232
                                     Array.Copy(ba, 5, valData, 0, 5)
                                 End If
                             End If
+                            msg = New FIFO_MessagesRs232.Message
                             msg.DeviceSource = iSource
                             msg.DeviceTarget = iTarget
                             msg.ControlHeader = result
@@ -947,10 +951,11 @@ Friend Class clsFrameRs232
                             StatusIn = EnumEstadoIn.RxStartSTX
                             If bAddNotCheckedDataToFIFO And m_myFrameData.CountElements > 0 Then
                                 'añadimos el dato no es valido.
-                                msg.Reset()
+                                msg = New FIFO_MessagesRs232.Message
                                 ReDim msg.RawData(0 To m_myFrameData.CountElements - 1)
                                 Array.Copy(m_myFrameData.GetArray, msg.RawData, m_myFrameData.CountElements)
                                 msg.bFrameOK = False
+                                MessageFIFO.PutMessage(msg)
                             End If
                             error_count = error_count + 1
                         End If
