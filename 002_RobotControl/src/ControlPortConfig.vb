@@ -236,7 +236,7 @@ Public Class ControlPortConfig
 
         RepaintDataInPortConfigControls()
         RepaintControls()
-        tcPortConfig.TabIndex = 0
+        tcPortConfig.SelectedIndex = 0
     End Sub
 
     ''' <summary>

@@ -805,6 +805,7 @@ Public Class FormTestLibrary
         ButConnect.Text = SERIAL_PORT_CONNECT
 
         bPortConnected = False
+        bStationConnected = False
         myUpdateAddressesControls()
 
     End Sub
@@ -971,6 +972,9 @@ Public Class FormTestLibrary
         Dim sText As String
 
         If bOk Then
+
+            ' The station has answered: a later time-out is a lost connection.
+            bStationConnected = True
 
             Dim Data As String = ""
 

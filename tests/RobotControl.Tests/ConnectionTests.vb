@@ -152,7 +152,7 @@ Public Class ConnectionTests
         station.StopStation()
         form.lbLogOrders.SelectedValue = "SMN"
         Dim boxes = MessageBoxesDuring(Sub() form.butLogRead.PerformClick(), 15)
-        Assert.Equal({"Cannot connect with station. Port /dev/ttyUSB0 (Error: )."}, boxes)
+        Assert.Equal({"Loose connection with station. Try to connect again. (Port: /dev/ttyUSB0 Error: )."}, boxes)
         Assert.Equal("Connect", form.ButConnect.Text)
         Assert.Contains("Disconnected. (TIME_OUT )", form.TextBox1.Text)
     End Sub
