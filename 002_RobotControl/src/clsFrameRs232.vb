@@ -186,20 +186,23 @@ Friend Class clsFrameRs232
     End Sub
 
     ''' <summary>
-    ''' StatusIn is left as it is in every Reset, so a decoder in the middle of a frame keeps
-    ''' appending to the emptied buffer.
+    ''' Every Reset also waits for a new STX again, so a frame cut short before it (on another
+    ''' port, or before a stop) does not swallow the start of the next one.
     ''' </summary>
     Public Sub Reset()
         m_myFrameData.Reset()
+        SetStatusIn(EnumEstadoIn.RxStartSTX)
     End Sub
 
     Public Sub Reset(ByVal protocol As EnumProtocolRs232)
         m_myFrameData.Reset()
+        SetStatusIn(EnumEstadoIn.RxStartSTX)
         m_FrameProtocol = protocol
     End Sub
 
     Public Sub Reset(ByVal bFrameProtocolWithAddresses As Boolean)
         m_myFrameData.Reset()
+        SetStatusIn(EnumEstadoIn.RxStartSTX)
         If bFrameProtocolWithAddresses Then
             m_FrameProtocol = EnumProtocolRs232.Addresses
         Else

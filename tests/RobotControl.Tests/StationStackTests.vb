@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The station-side code beside the jobs: temperatures and the copies of a port's values, the
-''' fixed-layout decoder, and the station control stack over a station stand-in.
+''' frame decoders, and the station control stack over a station stand-in.
 ''' </summary>
 Public Class StationStackTests
 
@@ -44,6 +44,18 @@ Public Class StationStackTests
         Assert.Equal({False, True, True}, messages.Select(Function(m) m.bFrameOK))
         Assert.Equal(Frame("AST100350", bcc:=&H55), messages(0).RawData)
         Assert.Equal({"ST100350", "ST200400"}, messages.Skip(1).Select(Function(m) Text.Encoding.ASCII.GetString(m.ControlCode.Concat(m.Datos).ToArray())))
+    End Sub
+
+    <Fact>
+    Sub Decoder_AfterAResetAFrameCutShortDoesNotSwallowTheNextOne()
+        ' As the station search reads one port, then resets the decoder for the next port.
+        Dim decoder As New clsFrameRs232(clsFrameRs232.EnumProtocolRs232.Unknown)
+        Dim fifo As New FIFO_MessagesRs232
+        decoder.DecodeCheckReceivedData(Frame("RSMN").Take(6).ToArray(), fifo)
+        decoder.Reset(clsFrameRs232.EnumProtocolRs232.Unknown)
+        decoder.DecodeCheckReceivedData(Frame("ASMNSD2  "), fifo)
+        Assert.Equal(1, fifo.Number)
+        Assert.Equal("SD2  ", Text.Encoding.ASCII.GetString(fifo.GetMessage().Datos))
     End Sub
 
     <Fact>
