@@ -21,7 +21,7 @@ Public Class LinkLayerTests
     ''' <summary>
     ''' A frame as a station sends it: STX, [addresses,] "A", code, data, ETX, BCC.
     ''' </summary>
-    Private Shared Function Frame(body As String, Optional bcc As Integer = -1) As Byte()
+    Friend Shared Function Frame(body As String, Optional bcc As Integer = -1) As Byte()
         Dim bytes As New List(Of Byte) From {2}
         bytes.AddRange(Text.Encoding.ASCII.GetBytes(body))
         bytes.Add(3)

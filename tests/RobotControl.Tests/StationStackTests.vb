@@ -4,14 +4,6 @@
 ''' </summary>
 Public Class StationStackTests
 
-    Private Shared Function Frame(body As String, Optional bcc As Integer = -1) As Byte()
-        Dim bytes As New List(Of Byte) From {2}
-        bytes.AddRange(Text.Encoding.ASCII.GetBytes(body))
-        bytes.Add(3)
-        bytes.Add(If(bcc >= 0, CByte(bcc), bytes.Aggregate(CByte(0), Function(x, b) x Xor b)))
-        Return bytes.ToArray()
-    End Function
-
     <Fact>
     Sub Temperature_FahrenheitIsRoundedFromTheFahrenheitFigure()
         ' 3180 is 668 F, 3150 is 662 F.
@@ -38,11 +30,11 @@ Public Class StationStackTests
     Sub FixedLayoutDecoder_QueuesWhatItCannotDecodeAndEachFrameApart()
         Dim decoder As New clsFrameRs232(clsFrameRs232.EnumProtocolRs232.NoAddresses)
         Dim fifo As New FIFO_MessagesRs232
-        Dim data = Frame("AST100350", bcc:=&H55).Concat(Frame("AST100350")).Concat(Frame("AST200400")).ToArray()
+        Dim data = LinkLayerTests.Frame("AST100350", bcc:=&H55).Concat(LinkLayerTests.Frame("AST100350")).Concat(LinkLayerTests.Frame("AST200400")).ToArray()
         decoder.DecodeCheckReceivedData_FrameProtocol(data, fifo, True)
         Dim messages = fifo.GetTable.Cast(Of FIFO_MessagesRs232.Message).ToList()
         Assert.Equal({False, True, True}, messages.Select(Function(m) m.bFrameOK))
-        Assert.Equal(Frame("AST100350", bcc:=&H55), messages(0).RawData)
+        Assert.Equal(LinkLayerTests.Frame("AST100350", bcc:=&H55), messages(0).RawData)
         Assert.Equal({"ST100350", "ST200400"}, messages.Skip(1).Select(Function(m) Text.Encoding.ASCII.GetString(m.ControlCode.Concat(m.Datos).ToArray())))
     End Sub
 
@@ -51,9 +43,9 @@ Public Class StationStackTests
         ' As the station search reads one port, then resets the decoder for the next port.
         Dim decoder As New clsFrameRs232(clsFrameRs232.EnumProtocolRs232.Unknown)
         Dim fifo As New FIFO_MessagesRs232
-        decoder.DecodeCheckReceivedData(Frame("RSMN").Take(6).ToArray(), fifo)
+        decoder.DecodeCheckReceivedData(LinkLayerTests.Frame("RSMN").Take(6).ToArray(), fifo)
         decoder.Reset(clsFrameRs232.EnumProtocolRs232.Unknown)
-        decoder.DecodeCheckReceivedData(Frame("ASMNSD2  "), fifo)
+        decoder.DecodeCheckReceivedData(LinkLayerTests.Frame("ASMNSD2  "), fifo)
         Assert.Equal(1, fifo.Number)
         Assert.Equal("SD2  ", Text.Encoding.ASCII.GetString(fifo.GetMessage().Datos))
     End Sub
