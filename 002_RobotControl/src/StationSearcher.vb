@@ -241,18 +241,14 @@ Friend Class SearchConnectUSB
                         End If
 
                         If m_IndexPort < 0 Then
-                            ' Can't find a match in this search, wait new searching
-                            If m_SearchRepeat = 0 Then
-                                newStatus = CSearchConnect.StatusConnect.WaitSearch
-                                If m_Timer_Search IsNot Nothing Then m_Timer_Search.Interval = MS_WAIT_SEARCH
-                            Else
-                                If m_PortSearchingInList >= m_SearchRepeat Then
-                                    StopSearch()
-                                    Exit Sub
-                                End If
-                                newStatus = CSearchConnect.StatusConnect.WaitSearch
-                                If m_Timer_Search IsNot Nothing Then m_Timer_Search.Interval = MS_WAIT_SEARCH
+                            ' Can't find a match in this search, wait new searching, unless the
+                            ' passes asked for are done
+                            If m_SearchRepeat <> 0 AndAlso m_PortSearchingInList >= m_SearchRepeat Then
+                                StopSearch()
+                                Exit Sub
                             End If
+                            newStatus = CSearchConnect.StatusConnect.WaitSearch
+                            If m_Timer_Search IsNot Nothing Then m_Timer_Search.Interval = MS_WAIT_SEARCH
                         Else
                             ' Open next port in list
                             driveName = m_PortsList(m_IndexPort)

@@ -195,14 +195,12 @@ Friend Class clsFrameRs232
     End Sub
 
     Public Sub Reset(ByVal protocol As EnumProtocolRs232)
-        m_myFrameData.Reset()
-        SetStatusIn(EnumEstadoIn.RxStartSTX)
+        Reset()
         m_FrameProtocol = protocol
     End Sub
 
     Public Sub Reset(ByVal bFrameProtocolWithAddresses As Boolean)
-        m_myFrameData.Reset()
-        SetStatusIn(EnumEstadoIn.RxStartSTX)
+        Reset()
         If bFrameProtocolWithAddresses Then
             m_FrameProtocol = EnumProtocolRs232.Addresses
         Else
