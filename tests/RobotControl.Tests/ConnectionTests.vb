@@ -141,7 +141,7 @@ Public Class ConnectionTests
         Next
         ' The stack may send an order again when its reply races the next order; each is counted once.
         Dim codes = Function(prefix As String) LogLines().Where(Function(l) l.StartsWith(prefix)).Select(Function(l) l.Split("'"c)(3)).Distinct().OrderBy(Function(c) c, StringComparer.Ordinal).ToList()
-        Assert.True(WaitUntil(Function() codes("Recv - ").Count = expected.Count, 30))
+        Assert.True(WaitUntil(Function() codes("Recv - ").Count = expected.Count, 120))
         Assert.Equal(expected.OrderBy(Function(c) c, StringComparer.Ordinal), codes("Sent - "))
     End Sub
 

@@ -31,22 +31,15 @@ Friend Module UI
     ''' </summary>
     Function MessageBoxesDuring(action As Action, Optional seconds As Double = 0.5) As List(Of String)
         Dim texts As New List(Of String)
-        Dim field = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         Dim closer As New Timer With {.Interval = 50}
-        AddHandler closer.Tick, Sub()
-                                    For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        If field.DeclaringType.IsInstanceOfType(f) AndAlso f.Visible Then
-                                            texts.Add(CStr(field.GetValue(f)))
-                                            f.DialogResult = DialogResult.OK
-                                            f.Close()
-                                        End If
-                                    Next
-                                End Sub
+        AddHandler closer.Tick, Sub() texts.AddRange(CloseMessageBoxes())
         closer.Start()
+        collecting += 1
         Try
             action()
             Pump(seconds)
         Finally
+            collecting -= 1
             closer.Stop()
             closer.Dispose()
         End Try
@@ -54,14 +47,52 @@ Friend Module UI
     End Function
 
     ''' <summary>
+    ''' Closes every message box open, on any thread; returns their texts.
+    ''' </summary>
+    Private Function CloseMessageBoxes() As List(Of String)
+        Dim texts As New List(Of String)
+        Dim field = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If field.DeclaringType.IsInstanceOfType(f) AndAlso f.Visible Then
+                texts.Add(CStr(field.GetValue(f)))
+                f.DialogResult = DialogResult.OK
+                f.Close()
+            End If
+        Next
+        Return texts
+    End Function
+
+    Private collecting As Integer = 0
+
+    ''' <summary>
+    ''' A message box that no test waits for would stop the run for good: while the watchdog runs,
+    ''' it closes such boxes, and Unexpected keeps their texts.
+    ''' </summary>
+    Function Watchdog() As Timer
+        Dim timer As New Timer With {.Interval = 1000}
+        AddHandler timer.Tick, Sub()
+                                   If collecting = 0 Then Unexpected.AddRange(CloseMessageBoxes())
+                               End Sub
+        timer.Start()
+        Return timer
+    End Function
+
+    Friend ReadOnly Unexpected As New List(Of String)
+
+    ''' <summary>
     ''' Runs an action that shows a modal dialog; meanwhile the script runs at every tick of the
-    ''' dialog's message loop until it returns True.
+    ''' dialog's message loop until it returns True. Dialogs still open after two minutes are closed.
     ''' </summary>
     Sub WhileModal(script As Func(Of Boolean), action As Action)
         Dim done = False
+        Dim limit = Date.Now.AddMinutes(2)
         Dim ticker As New Timer With {.Interval = 100}
         AddHandler ticker.Tick, Sub()
                                     If Not done Then done = script()
+                                    If Date.Now < limit Then Return
+                                    For Each f In Application.OpenForms.Cast(Of Form).Where(Function(w) w.Modal).ToList()
+                                        f.Close()
+                                    Next
                                 End Sub
         ticker.Start()
         Try
@@ -110,7 +141,7 @@ Friend Class StationStandIn
         m_Station = Process.Start(New ProcessStartInfo("mono", """" & StationStub & """ " & m_End & " " & stationArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         ' The stand-in prints its first line once the port is open.
         Dim output = m_Station.StandardOutput
-        output.ReadLine()
+        If Not output.ReadLineAsync().Wait(30000) Then Throw New InvalidOperationException("the station stand-in did not start on " & Port)
         Threading.Tasks.Task.Run(Sub()
                                      Dim line = output.ReadLine()
                                      Do Until line Is Nothing
@@ -169,6 +200,8 @@ Public MustInherit Class MainWindowTest
 
     Protected ReadOnly form As New FormTestLibrary
 
+    Private ReadOnly watchdog As Timer = UI.Watchdog()
+
     Protected Sub New()
         form.Show()
         Application.DoEvents()
@@ -177,6 +210,10 @@ Public MustInherit Class MainWindowTest
     Public Overridable Sub Dispose() Implements IDisposable.Dispose
         form.Close()
         form.Dispose()
+        watchdog.Dispose()
+        Dim texts = Unexpected.ToList()
+        Unexpected.Clear()
+        Assert.Empty(texts)
     End Sub
 
     Protected ReadOnly Property Panel As ControlPortConfig

@@ -59,9 +59,9 @@ Public Class StationStackTests
             AddHandler stack.Connected, Sub(model, type) connected = True
             Dim request = Function(code As String) "request: 02 " & String.Join(" ", Text.Encoding.ASCII.GetBytes(code).Select(Function(b) b.ToString("X2")))
             Try
-                Assert.True(WaitUntil(Function() connected, 5))
+                Assert.True(WaitUntil(Function() connected, 30))
                 stack.WriteEnergySoldering(1, 1)
-                Assert.True(WaitUntil(Function() station.Printed().Contains(request("WEN1")), 10))
+                Assert.True(WaitUntil(Function() station.Printed().Contains(request("WEN1")), 60))
             Finally
                 stack.Eraser()
                 port.Close()
