@@ -91,7 +91,7 @@ Public Class FormTestLibrary
 
     End Sub
 
-    Private Sub FormLog_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub FormTestLibrary_FormClosing(sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
 
         myDisconnectPort()
 
@@ -915,12 +915,12 @@ Public Class FormTestLibrary
 
     End Sub
 
-    Private Sub Stack_apl_MILEVIA_Int_SentLowLevel(ByVal RawFrame As Byte(), ByVal Target As Byte, ByVal ControlHeader As Byte, ByVal ControlCode As Byte(), ByVal Datos As Byte()) Handles oStackApl.SentLowLevel
+    Private Sub oStackApl_SentLowLevel(ByVal RawFrame As Byte(), ByVal Target As Byte, ByVal ControlHeader As Byte, ByVal ControlCode As Byte(), ByVal Datos As Byte()) Handles oStackApl.SentLowLevel
 
         ' The stack raises its events on its own threads; each handler runs again on the UI thread,
         ' without waiting for it (see LogAdd), so only that thread touches the controls.
         If InvokeRequired Then
-            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.SentLowLevelEventHandler(AddressOf Stack_apl_MILEVIA_Int_SentLowLevel), RawFrame, Target, ControlHeader, ControlCode, Datos)
+            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.SentLowLevelEventHandler(AddressOf oStackApl_SentLowLevel), RawFrame, Target, ControlHeader, ControlCode, Datos)
             Exit Sub
         End If
 
@@ -954,10 +954,10 @@ Public Class FormTestLibrary
 
     End Sub
 
-    Private Sub Stack_apl_MILEVIA_Int_ReceivedResponseLowLevel(ByVal bOk As Boolean, ByVal RawFrame As Byte(), ByVal Origen As Byte, ByVal ControlHeader As Byte, ByVal ControlCode As Byte(), ByVal Datos As Byte()) Handles oStackApl.ReceivedResponseLowLevel
+    Private Sub oStackApl_ReceivedResponseLowLevel(ByVal bOk As Boolean, ByVal RawFrame As Byte(), ByVal Origen As Byte, ByVal ControlHeader As Byte, ByVal ControlCode As Byte(), ByVal Datos As Byte()) Handles oStackApl.ReceivedResponseLowLevel
 
         If InvokeRequired Then
-            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.ReceivedResponseLowLevelEventHandler(AddressOf Stack_apl_MILEVIA_Int_ReceivedResponseLowLevel), bOk, RawFrame, Origen, ControlHeader, ControlCode, Datos)
+            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.ReceivedResponseLowLevelEventHandler(AddressOf oStackApl_ReceivedResponseLowLevel), bOk, RawFrame, Origen, ControlHeader, ControlCode, Datos)
             Exit Sub
         End If
 
@@ -1016,10 +1016,10 @@ Public Class FormTestLibrary
     ''' <summary>
     ''' TIME_OUT, ERROR_DLL and ERROR_PHL close the connection. Other error types are only logged.
     ''' </summary>
-    Private Sub errorserialport(ByVal Tipo As rs232_Th_Stack_apl_MILEVIA.EnumConnectError, ByVal sMessage As String) Handles oStackApl.ErrorSerialPort
+    Private Sub oStackApl_ErrorSerialPort(ByVal Tipo As rs232_Th_Stack_apl_MILEVIA.EnumConnectError, ByVal sMessage As String) Handles oStackApl.ErrorSerialPort
 
         If InvokeRequired Then
-            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.ErrorSerialPortEventHandler(AddressOf errorserialport), Tipo, sMessage)
+            BeginInvoke(New rs232_Th_Stack_apl_MILEVIA.ErrorSerialPortEventHandler(AddressOf oStackApl_ErrorSerialPort), Tipo, sMessage)
             Exit Sub
         End If
 

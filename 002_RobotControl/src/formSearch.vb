@@ -32,7 +32,7 @@ Public Class FormSearch
     ''' <summary>
     ''' Runs each time the dialog is shown: the same instance is shown again, and Load runs once.
     ''' </summary>
-    Private Sub FormSearch_Load(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
+    Private Sub FormSearch_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
         If Not Visible Then Exit Sub
         selectedDiscoveredStation.Reset()
         m_searcher = New CSearchManager
@@ -189,7 +189,7 @@ Public Class FormSearch
         status1.Text = sText
     End Sub
 
-    Private Sub DataGridView1_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles gridStations.CellDoubleClick
+    Private Sub gridStations_CellDoubleClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles gridStations.CellDoubleClick
         If gridStations.Rows.Count = 0 Then
             Exit Sub
         End If

@@ -1581,7 +1581,7 @@ Friend Class rs232_ControlStackStation
     ''' refresh from interleaving their requests. The timer is re-armed only while communication is
     ''' not stopped.
     ''' </summary>
-    Private Sub TimerStatus_Tick(sender As Object, e As System.EventArgs) Handles TimerManagement.Elapsed
+    Private Sub TimerManagement_Elapsed(sender As Object, e As System.EventArgs) Handles TimerManagement.Elapsed
         SyncLock LockTimer
             Call LoadAllInfoPort()
             If Not bTimerManagementStoppedCom Then TimerManagement.Start()
@@ -1845,7 +1845,7 @@ Friend Class rs232_ControlStackStation
     End Sub
 
 
-    Private Sub Stack_apl_MILEVIA_Int_ReceivedResponse1LowLevel(bOk As Boolean, RawFrame() As Byte, Origen As Byte, ControlHeader As Byte, ControlCode() As Byte, Datos() As Byte) Handles rs232_Stack_apl_MILEVIA_Int.ReceivedResponseLowLevel
+    Private Sub Stack_apl_MILEVIA_Int_ReceivedResponseLowLevel(bOk As Boolean, RawFrame() As Byte, Origen As Byte, ControlHeader As Byte, ControlCode() As Byte, Datos() As Byte) Handles rs232_Stack_apl_MILEVIA_Int.ReceivedResponseLowLevel
         RaiseEvent ReceivedResponseLowlevel(bOk, RawFrame, Origen, ControlHeader, ControlCode, Datos)
     End Sub
 
@@ -1860,7 +1860,7 @@ Friend Class rs232_ControlStackStation
     ''' code and stores the value in Info_Station or Info_Port. Every branch stores data only when
     ''' ControlHeader is 65. Any other header leaves the stored values as they were.
     ''' </summary>
-    Private Sub Stack_apl_MILEVIA_Int_ReceiveResponse1(NumStream As UInteger, ControlHeader As Byte, ControlCode() As Byte, Datos() As Byte) Handles rs232_Stack_apl_MILEVIA_Int.ReceivedResponse
+    Private Sub Stack_apl_MILEVIA_Int_ReceivedResponse(NumStream As UInteger, ControlHeader As Byte, ControlCode() As Byte, Datos() As Byte) Handles rs232_Stack_apl_MILEVIA_Int.ReceivedResponse
         Dim sControlCodeMessage As String
         Dim iPortContNbr As Integer
         Dim iToolNbr As Integer

@@ -574,7 +574,7 @@ Friend Class rs232_Stack_apl_MILEVIA
     End Sub
 
     'Pulso del temporizador cuando no recibe respuesta
-    Private Sub TimerIn_Elapsed(ByVal sender As Object,
+    Private Sub TimerRepeater_Elapsed(ByVal sender As Object,
                                 ByVal e As System.Timers.ElapsedEventArgs) Handles TimerRepeater.Elapsed
 
         SyncLock LockTimerRepeter

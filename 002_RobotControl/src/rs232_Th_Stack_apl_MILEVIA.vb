@@ -68,10 +68,10 @@ Class rs232_Th_Stack_apl_MILEVIA
         NewInstanciaHijo.RestartCom()
     End Sub
 
-    Private Sub InstanciaHijo1_PasaRefHijo(ByRef Hijo As rs232_Stack_apl_MILEVIA) Handles InstanciaHijo.PasaRefHijo
+    Private Sub InstanciaHijo_PasaRefHijo(ByRef Hijo As rs232_Stack_apl_MILEVIA) Handles InstanciaHijo.PasaRefHijo
         NewInstanciaHijo = Hijo
     End Sub
-    Private Sub NewInstanciaHijo1_ReceivedResponse(ByVal NumStream As UInteger, ByVal ControlHeader As Byte, ByVal ControlCode() As Byte, ByVal Datos() As Byte) Handles NewInstanciaHijo.ReceivedResponse
+    Private Sub NewInstanciaHijo_ReceivedResponse(ByVal NumStream As UInteger, ByVal ControlHeader As Byte, ByVal ControlCode() As Byte, ByVal Datos() As Byte) Handles NewInstanciaHijo.ReceivedResponse
         ' Only the first reply whose ControlCode equals the maintenance command without its first
         ' character marks the link as connected; that reply raises Connected instead of
         ' ReceivedResponse. Example: a maintenance command "#ABC" is matched against "ABC".
@@ -85,16 +85,16 @@ Class rs232_Th_Stack_apl_MILEVIA
     ''' <summary>
     ''' Forwards frames sent by the stack.
     ''' </summary>
-    Private Sub NewInstanciaHijo1_ReceivedResponseLowLevel(ByVal RawFrame() As Byte, Target As Byte, ByVal ControlHeader As Byte, ByVal ControlCode() As Byte, ByVal Datos() As Byte) Handles NewInstanciaHijo.SentLowLevel
+    Private Sub NewInstanciaHijo_SentLowLevel(ByVal RawFrame() As Byte, Target As Byte, ByVal ControlHeader As Byte, ByVal ControlCode() As Byte, ByVal Datos() As Byte) Handles NewInstanciaHijo.SentLowLevel
         RaiseEvent SentLowLevel(RawFrame, Target, ControlHeader, ControlCode, Datos)
     End Sub
     ''' <summary>
     ''' Forwards frames received by the stack.
     ''' </summary>
-    Private Sub NewInstanciaHijo1_SentResponseLowLevel(ByVal bOk As Boolean, ByVal RawFrame() As Byte, Origen As Byte, ByVal ControlHeader As Byte, ByVal ControlCode() As Byte, ByVal Datos() As Byte) Handles NewInstanciaHijo.ReceivedResponseLowLevel
+    Private Sub NewInstanciaHijo_ReceivedResponseLowLevel(ByVal bOk As Boolean, ByVal RawFrame() As Byte, Origen As Byte, ByVal ControlHeader As Byte, ByVal ControlCode() As Byte, ByVal Datos() As Byte) Handles NewInstanciaHijo.ReceivedResponseLowLevel
         RaiseEvent ReceivedResponseLowLevel(bOk, RawFrame, Origen, ControlHeader, ControlCode, Datos)
     End Sub
-    Private Sub NewInstanciaHijo1_ErrorSerialPort(NumError As EnumConnectError, sMessage As String) Handles NewInstanciaHijo.ErrorSerialPort
+    Private Sub NewInstanciaHijo_ErrorSerialPort(NumError As EnumConnectError, sMessage As String) Handles NewInstanciaHijo.ErrorSerialPort
         ' Any port error clears Connect, so Send returns 0 until the maintenance reply arrives
         ' again.
         Connect = False
