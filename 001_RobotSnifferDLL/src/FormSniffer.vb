@@ -105,11 +105,11 @@ Public Class FormSniffer
 
     '----------------------------------------------------------------------------
 
-    Private Sub logRTB_VScroll(sander As Object, e As EventArgs)
+    Private Sub logRTB_VScroll(sender As Object, e As EventArgs)
 
         Dim pointScroll As Point
 
-        Dim logRTB As Extended_RichTextBox = CType(sander, Extended_RichTextBox)
+        Dim logRTB As Extended_RichTextBox = CType(sender, Extended_RichTextBox)
 
 
         ' The two logs hold the same text, so scrolling either one moves the other to the same
@@ -402,8 +402,8 @@ Public Class FormSniffer
     Private Function StartSniffer() As Boolean
 
         ' The names are set in the Try blocks below, which report a name that is not valid.
-        Dim Q1 As New System.IO.Ports.SerialPort()
-        Dim Q2 As New System.IO.Ports.SerialPort()
+        Dim port1 As New System.IO.Ports.SerialPort()
+        Dim port2 As New System.IO.Ports.SerialPort()
 
         m_SnifferActive = True
 
@@ -422,15 +422,15 @@ Public Class FormSniffer
         logRTB_FC("Start Sniffer", Drawing.Color.Green)
 
         Try
-            Q1.PortName = cbSerialPort1.Text
-            Q1.Close()
+            port1.PortName = cbSerialPort1.Text
+            port1.Close()
         Catch ex As Exception
             MsgBox("Error in " & labSerialPort1.Text & ": " & ex.Message)
             Return False
         End Try
 
         Try
-            Q2.PortName = cbSerialPort2.Text
+            port2.PortName = cbSerialPort2.Text
         Catch ex As Exception
             MsgBox("Error in " & labSerialPort2.Text & ": " & ex.Message)
             Return False
@@ -443,7 +443,7 @@ Public Class FormSniffer
         If phl1 IsNot Nothing Then phl1.Eraser()
         Try
             ' Params : port, port configuration
-            phl1 = New rs232_Stack_phl(Q1, myPortConfig)
+            phl1 = New rs232_Stack_phl(port1, myPortConfig)
         Catch ex As Exception
             MsgBox("Error in " & labSerialPort1.Text & ": " & ex.Message)
             Return False
@@ -456,7 +456,7 @@ Public Class FormSniffer
         If phl2 IsNot Nothing Then phl2.Eraser()
         Try
             ' Params : port, port configuration
-            phl2 = New rs232_Stack_phl(Q2, myPortConfig)
+            phl2 = New rs232_Stack_phl(port2, myPortConfig)
         Catch ex As Exception
             MsgBox("Error in " & labSerialPort2.Text & ": " & ex.Message)
             Return False

@@ -246,7 +246,7 @@ Public Class ControlPortConfig
     Private Sub LoadPortConfigControls()
 
         Dim ind As Integer, indDefaultBaudRate As Integer, _
-            indDefaultParity As Integer, textData As String = ""
+            indDefaultParity As Integer, indDefaultStopBits As Integer, textData As String = ""
 
         '--- Baud Rate
         cbPort_BaudRate.Items.Clear()
@@ -274,15 +274,14 @@ Public Class ControlPortConfig
 
         '--- Stop Bits
         cbPort_StopBits.Items.Clear()
-        ' indDefaultParity is reused here to hold the stop-bits default ("One").
-        indDefaultParity = 0
+        indDefaultStopBits = 0
         For Each value As Object In [Enum].GetValues(GetType(IO.Ports.StopBits))
             textData = value.ToString
             ind = cbPort_StopBits.Items.Add(textData)
 
-            If textData = "One" Then indDefaultParity = ind
+            If textData = "One" Then indDefaultStopBits = ind
         Next
-        cbPort_StopBits.SelectedIndex = indDefaultParity
+        cbPort_StopBits.SelectedIndex = indDefaultStopBits
     End Sub
 
 

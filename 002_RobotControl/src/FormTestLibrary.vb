@@ -251,19 +251,19 @@ Public Class FormTestLibrary
 
         Dim sLogText As String
 
-        Dim sFridgeReadWrite, sFridgeValue As String
+        Dim sReadWrite, sValue As String
 
         Dim sTool As String
         Dim sPort As String
 
         sLogText = ""
-        sFridgeReadWrite = ""
-        sFridgeValue = ""
+        sReadWrite = ""
+        sValue = ""
         sTool = ""
         sPort = ""
 
-        If sender Is butLogRead Then sFridgeReadWrite = "R"
-        If sender Is butLogWrite Then sFridgeReadWrite = "W"
+        If sender Is butLogRead Then sReadWrite = "R"
+        If sender Is butLogWrite Then sReadWrite = "W"
 
         ' Port and tool are required only when their combos are enabled, as set from the selected
         ' order's type.
@@ -291,13 +291,13 @@ Public Class FormTestLibrary
         ' addresses.
         If bPortConnected Then
 
-            myLogSendManual(sFridgeReadWrite, tbCommand.Text, tbLogData.Text, sPort.Trim, sTool.Trim)
+            myLogSendManual(sReadWrite, tbCommand.Text, tbLogData.Text, sPort.Trim, sTool.Trim)
 
         Else
             ' Port is not connected. So, we'll generate frame only to show it.
 
             Dim Frame As New clsFrameRs232(ctrlPortConf.WithAddresses)
-            Frame.SetFrame(sFridgeReadWrite, CByte(ctrlPortConf.LocalAddress), CByte(ctrlPortConf.StationAddress), tbCommand.Text, tbLogData.Text, sPort.Trim, sTool.Trim)
+            Frame.SetFrame(sReadWrite, CByte(ctrlPortConf.LocalAddress), CByte(ctrlPortConf.StationAddress), tbCommand.Text, tbLogData.Text, sPort.Trim, sTool.Trim)
 
             If rbShowRawInHexa.Checked Then
                 sLogText = strUtils.bytesToHexa(Frame.GetFrame)
@@ -835,10 +835,10 @@ Public Class FormTestLibrary
 
 
         If oStackApl IsNot Nothing Then
-            Dim tool As String = "SMN"
+            Dim sControlCode As String = "SMN"
             ' The reply is handled in ReceivedResponseLowLevel, which stores the model and refills
             ' the tool list.
-            ReadGral(tool, , GenericStationTools.NO_TOOL) ' We want to know the model.
+            ReadGral(sControlCode, , GenericStationTools.NO_TOOL) ' We want to know the model.
         Else
             sStationModel = ""
             myFillPortTools()

@@ -167,7 +167,7 @@ Friend Class SearchConnectUSB
     Private Sub Timer_Search_Elapsed(sender As Object, e As System.Timers.ElapsedEventArgs) Handles m_Timer_Search.Elapsed
 
         Dim blStartTimer As Boolean = True
-        Dim driveName As String = ""
+        Dim portName As String = ""
         Dim aserialPort As System.IO.Ports.SerialPort
         Dim sAction As String = ""
         ' System.Timers.Timer raises Elapsed on a pool thread. The lock keeps state steps from
@@ -251,21 +251,21 @@ Friend Class SearchConnectUSB
                             If m_Timer_Search IsNot Nothing Then m_Timer_Search.Interval = MS_WAIT_SEARCH
                         Else
                             ' Open next port in list
-                            driveName = m_PortsList(m_IndexPort)
+                            portName = m_PortsList(m_IndexPort)
 
                             ' The target address is shown in decimal, for example "Target Address:
                             ' 12".
-                            sAction = "Searching port: " & driveName & " Protocol: " &
+                            sAction = "Searching port: " & portName & " Protocol: " &
                                       [Enum].GetName(GetType(clsFrameRs232.EnumProtocolRs232), m_SearchingStatus.m_Conection_FrameProtocol) &
                                       " Target Address: " & m_SearchingStatus.m_stationNumDevice.ToString
 
                             RaiseAction(sAction)
 
                             aserialPort = New System.IO.Ports.SerialPort()
-                            aserialPort.PortName = driveName
+                            aserialPort.PortName = portName
                             m_SerialPort_Int = New RoutinesLibrary.IO.SerialPort(aserialPort)
                             m_SerialPort_Int.ConfigPort(m_PortConfig)
-                            m_SearchingStatus.m_PortName = driveName
+                            m_SearchingStatus.m_PortName = portName
 
                             ' Leftover input and frame state from the previous port or address
                             ' must be cleared before the handshake. Otherwise old bytes would be
@@ -324,8 +324,8 @@ Friend Class SearchConnectUSB
                         m_SearchingStatus.m_iReintentosHS += 1
 
                         aserialPort = New System.IO.Ports.SerialPort()
-                        driveName = m_SearchingStatus.m_PortName
-                        aserialPort.PortName = driveName
+                        portName = m_SearchingStatus.m_PortName
+                        aserialPort.PortName = portName
                         m_SerialPort_Int = New RoutinesLibrary.IO.SerialPort(aserialPort)
                         m_SerialPort_Int.ConfigPort(m_PortConfig)
 

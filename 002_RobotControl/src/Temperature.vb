@@ -6,17 +6,17 @@ Friend Class Temperature
     Implements ICloneable
 
 #Region "Variables privadas"
-    Private newPropertyValue As Integer
+    Private m_Value As Integer
 #End Region
 
 #Region "Propiedades Publicas"
 
     Public Property Value() As Integer
         Get
-            Return Me.newPropertyValue
+            Return Me.m_Value
         End Get
         Set(ByVal value As Integer)
-            Me.newPropertyValue = value
+            Me.m_Value = value
         End Set
     End Property
 
@@ -36,9 +36,9 @@ Friend Class Temperature
     ''' The result is always a multiple of 5. For example, 3150 \ 45 = 70, and 70 times 5 gives 350.
     ''' </summary>
     Public Function ToCelsius() As Integer
-        ToCelsius = Me.newPropertyValue \ 45
+        ToCelsius = Me.m_Value \ 45
 
-        If Me.newPropertyValue Mod 45 >= 5 Then ToCelsius += 1
+        If Me.m_Value Mod 45 >= 5 Then ToCelsius += 1
         ToCelsius *= 5
     End Function
 
@@ -47,16 +47,16 @@ Friend Class Temperature
     ''' 66 times 10 gives 660.
     ''' </summary>
     Public Function ToFahrenheit() As Integer
-        ToFahrenheit = (Me.newPropertyValue \ 5) + 32
+        ToFahrenheit = (Me.m_Value \ 5) + 32
         ToFahrenheit = ToFahrenheit \ 10
 
-        If ((Me.newPropertyValue \ 5) + 32) Mod 10 >= 5 Then ToFahrenheit += 1
+        If ((Me.m_Value \ 5) + 32) Mod 10 >= 5 Then ToFahrenheit += 1
         ToFahrenheit *= 10
     End Function
 
 
     Public Sub InCelsius(ByVal value As Integer)
-        Me.newPropertyValue = (value * 9)
+        Me.m_Value = (value * 9)
     End Sub
 
 
@@ -64,7 +64,7 @@ Friend Class Temperature
     ''' For example, 212 stores (212 - 32) * 5 = 900, which ToCelsius turns into 100.
     ''' </summary>
     Public Sub InFahrenheit(ByVal value As Integer)
-        Me.newPropertyValue = ((value - 32) * 5)
+        Me.m_Value = ((value - 32) * 5)
     End Sub
 
 #Region "Implements ICloneable"

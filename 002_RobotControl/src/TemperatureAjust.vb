@@ -6,7 +6,7 @@ Friend Class TemperatureAjust
     Implements ICloneable
 
 #Region "Variables privadas"
-    Private newPropertyValue As Integer
+    Private m_Value As Integer
 
 #End Region
 
@@ -14,10 +14,10 @@ Friend Class TemperatureAjust
 
     Public Property Value() As Integer
         Get
-            Return Me.newPropertyValue
+            Return Me.m_Value
         End Get
         Set(ByVal value As Integer)
-            Me.newPropertyValue = value
+            Me.m_Value = value
         End Set
     End Property
 
@@ -36,19 +36,19 @@ Friend Class TemperatureAjust
     ''' Integer division truncates toward zero. A stored -450 gives -50, and a stored -4 gives 0.
     ''' </summary>
     Public Function ToCelsius() As Integer
-        ToCelsius = Me.newPropertyValue \ 9
+        ToCelsius = Me.m_Value \ 9
     End Function
 
     Public Function ToFahrenheit() As Integer
-        ToFahrenheit = Me.newPropertyValue \ 5
+        ToFahrenheit = Me.m_Value \ 5
     End Function
 
     Public Sub InCelsius(ByVal value As Integer)
-        Me.newPropertyValue = (value * 9)
+        Me.m_Value = (value * 9)
     End Sub
 
     Public Sub InFahrenheit(ByVal value As Integer)
-        Me.newPropertyValue = (value * 5)
+        Me.m_Value = (value * 5)
     End Sub
 
 #Region "Implements ICloneable"

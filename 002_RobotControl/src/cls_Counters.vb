@@ -21,17 +21,17 @@ Friend Class cls_Counters
     ''' Every field is an Integer, so the copy shares nothing with the original.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim leveIn As New cls_Counters
+        Dim counters As New cls_Counters
 
-        leveIn.ContPlugHours = Me.ContPlugHours
-        leveIn.ContWorkHours = Me.ContWorkHours
-        leveIn.ContSleepHours = Me.ContSleepHours
-        leveIn.ContHiberHours = Me.ContHiberHours
-        leveIn.ContIdleHours = Me.ContIdleHours
-        leveIn.ContSleepCycles = Me.ContSleepCycles
-        leveIn.ContDesoldCycles = Me.ContDesoldCycles
+        counters.ContPlugHours = Me.ContPlugHours
+        counters.ContWorkHours = Me.ContWorkHours
+        counters.ContSleepHours = Me.ContSleepHours
+        counters.ContHiberHours = Me.ContHiberHours
+        counters.ContIdleHours = Me.ContIdleHours
+        counters.ContSleepCycles = Me.ContSleepCycles
+        counters.ContDesoldCycles = Me.ContDesoldCycles
 
-        Return leveIn
+        Return counters
 
     End Function
 #End Region

@@ -21,16 +21,16 @@ Friend Class cls_CountersSF
     ''' Every field is an Integer, so the copy shares nothing with the original.
     ''' </summary>
     Public Function Clone() As Object Implements ICloneable.Clone
-        Dim leveIn As New cls_CountersSF
+        Dim counters As New cls_CountersSF
 
-        leveIn.ContPlugHours = Me.ContPlugHours
-        leveIn.ContPlugHoursPartial = Me.ContPlugHoursPartial
-        leveIn.ContFeedingHours = Me.ContFeedingHours
-        leveIn.ContFeedingHoursPartial = Me.ContFeedingHoursPartial
-        leveIn.ContTinFedMeters = Me.ContTinFedMeters
-        leveIn.ContTinFedMetersPartial = Me.ContTinFedMetersPartial
+        counters.ContPlugHours = Me.ContPlugHours
+        counters.ContPlugHoursPartial = Me.ContPlugHoursPartial
+        counters.ContFeedingHours = Me.ContFeedingHours
+        counters.ContFeedingHoursPartial = Me.ContFeedingHoursPartial
+        counters.ContTinFedMeters = Me.ContTinFedMeters
+        counters.ContTinFedMetersPartial = Me.ContTinFedMetersPartial
 
-        Return leveIn
+        Return counters
 
     End Function
 #End Region

@@ -80,44 +80,44 @@ Friend Class cls_Station
 
     Public Function Clone() As Object Implements ICloneable.Clone
 
-        Dim _port As New cls_Station
+        Dim _station As New cls_Station
 
 
         ' The copy holds the same SerialPort object, so opening or closing it through either one
         ' affects both.
-        _port.SerialPort = Me.SerialPort
-        _port.TargetAddress = Me.TargetAddress
-        _port.LocalAddress = Me.LocalAddress
+        _station.SerialPort = Me.SerialPort
+        _station.TargetAddress = Me.TargetAddress
+        _station.LocalAddress = Me.LocalAddress
 
-        _port.Connected = Me.Connected
-        _port.Model = Me.Model
-        _port.Type = Me.Type
+        _station.Connected = Me.Connected
+        _station.Model = Me.Model
+        _station.Type = Me.Type
 
-        _port.StationError = Me.StationError
+        _station.StationError = Me.StationError
 
         ' Temperatures and CountersSF are cloned, so changing them on the copy leaves the original
         ' alone.
-        _port.MaxTemp = CType(Me.MaxTemp.Clone, Temperature)
+        _station.MaxTemp = CType(Me.MaxTemp.Clone, Temperature)
 
-        _port.MinTemp = CType(Me.MinTemp.Clone, Temperature)
+        _station.MinTemp = CType(Me.MinTemp.Clone, Temperature)
 
-        _port.PowerLimit = Me.PowerLimit
+        _station.PowerLimit = Me.PowerLimit
 
-        _port.Temp_TRAFO = CType(Me.Temp_TRAFO.Clone, Temperature)
+        _station.Temp_TRAFO = CType(Me.Temp_TRAFO.Clone, Temperature)
 
 #Region "Propiedades EXCLUSIVAS Sold SF"
 
-        _port.StationErrorSF = Me.StationErrorSF
-        _port.FeedingModeSF = Me.FeedingModeSF
-        _port.WireThicknessSF = Me.WireThicknessSF
-        _port.TinLengthSF_MM = Me.TinLengthSF_MM
-        _port.FeedingSpeedSF_MM = Me.FeedingSpeedSF_MM
+        _station.StationErrorSF = Me.StationErrorSF
+        _station.FeedingModeSF = Me.FeedingModeSF
+        _station.WireThicknessSF = Me.WireThicknessSF
+        _station.TinLengthSF_MM = Me.TinLengthSF_MM
+        _station.FeedingSpeedSF_MM = Me.FeedingSpeedSF_MM
 
-        _port.CountersSF = CType(Me.CountersSF.Clone, cls_CountersSF)
+        _station.CountersSF = CType(Me.CountersSF.Clone, cls_CountersSF)
 
 #End Region
 
-        Return _port
+        Return _station
 
     End Function
 

@@ -105,8 +105,8 @@ Friend Class rs232_Stack_apl_MILEVIA
     'mantenimiento
     Private LockMessagesSend As New Object
 
-    'Sincronizar el temporizador que esta a la espera de respuesta
-    Private LockTimer2 As New Object
+    'Sincronizar el temporizador de mantenimiento
+    Private LockTimerMaintenance As New Object
 
     'Sincronizar el temporizador que esta a la espera de respuesta
     Private LockTimerRepeter As New Object
@@ -561,7 +561,7 @@ Friend Class rs232_Stack_apl_MILEVIA
     Private Sub TimerConnectMaintenance_Elapsed(ByVal sender As Object,
                                                 ByVal e As System.Timers.ElapsedEventArgs) Handles TimerConnectMaintenance.Elapsed
 
-        SyncLock LockTimer2
+        SyncLock LockTimerMaintenance
 
             ' The maintenance command goes through the normal queue, so it must encode to exactly
             ' 4 ASCII bytes: the header plus a 3-byte code, as in "RSER". Any other length makes

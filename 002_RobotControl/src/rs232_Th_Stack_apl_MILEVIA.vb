@@ -105,7 +105,7 @@ End Class
 
 Class rs232_Stack_apl_MILEVIA_Base
     Private ProcesoPadre As rs232_Th_Stack_apl_MILEVIA
-    Private InsSeachPort As rs232_Stack_apl_MILEVIA
+    Private NewInstanciaHijo As rs232_Stack_apl_MILEVIA
     Private stack_dll As rs232_Stack_dll
     Private TargetAddress As Byte
     Friend Event PasaRefHijo(ByRef Hijo As rs232_Stack_apl_MILEVIA)
@@ -120,7 +120,7 @@ Class rs232_Stack_apl_MILEVIA_Base
     ''' Runs on ThreadHijo and hands the new instance back to the parent through PasaRefHijo.
     ''' </summary>
     Friend Sub CrearNuevoProceso()
-        InsSeachPort = New rs232_Stack_apl_MILEVIA(stack_dll, TargetAddress, ProcesoPadre)
-        RaiseEvent PasaRefHijo(InsSeachPort)
+        NewInstanciaHijo = New rs232_Stack_apl_MILEVIA(stack_dll, TargetAddress, ProcesoPadre)
+        RaiseEvent PasaRefHijo(NewInstanciaHijo)
     End Sub
 End Class
