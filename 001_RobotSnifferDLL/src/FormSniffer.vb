@@ -731,8 +731,7 @@ Public Class FormSniffer
 
             logRTB_FC(vbCrLf & sCOM & "[" & myDateTime.ToString("yyyy/MM/dd HH:mm:ss.ffff") & "]", Drawing.Color.Red)
 
-            Dim stt1 As String = vbCrLf & "Data cannot be decoded: "
-            logRTB_FC(stt1 & strUtils.bytesToNum(RawFrame), Drawing.Color.Red)
+            logRTB_FC(vbCrLf & "Data cannot be decoded: " & strUtils.bytesToNum(RawFrame), Drawing.Color.Red)
 
         End If
 
@@ -880,7 +879,6 @@ Public Class FormSniffer
 
         SyncLock LockReceived
 
-            Dim sCOM1 As String = sCOM
             Dim ts As Date = Now
 
 
@@ -888,7 +886,7 @@ Public Class FormSniffer
 
             For Each frame As FIFO_MessagesRs232.Message In m_MessagesFIFOIn1.GetTable
 
-                RaiseEvent DataReceivedLowLevel(sCOM1, frame.bFrameOK, frame.RawData, ts)
+                RaiseEvent DataReceivedLowLevel(sCOM, frame.bFrameOK, frame.RawData, ts)
 
 
             Next

@@ -405,12 +405,12 @@ Public Class FormTestLibrary
                                     For ntool As Integer = 0 To cbLogTool.Items.Count - 1
                                         tool = Trim(cbLogTool.Items.Item(ntool).Replace("*", ""))
 
-                                        myLogSendManual(read_write, com.Trim, "".Trim, port.Trim, tool.Trim)
+                                        myLogSendManual(read_write, com.Trim, "", port.Trim, tool.Trim)
                                     Next
 
                                 End If
                             Else
-                                myLogSendManual(read_write, com.Trim, "".Trim, port.Trim, tool.Trim)
+                                myLogSendManual(read_write, com.Trim, "", port.Trim, tool.Trim)
                             End If
 
                         Next

@@ -234,7 +234,7 @@ Friend Class clsFrameRs232
         Dim bcc As Byte
         bcc = 0
         For Each val As Byte In Data
-            bcc = bcc Xor CInt(val)
+            bcc = bcc Xor val
         Next
         Return bcc
     End Function
@@ -632,7 +632,7 @@ Friend Class clsFrameRs232
 
             CheckDecodeFrame = EnumFrameError.Ok
         Catch ex As Exception
-            ret.Add(fError & EnumFrameError.Exception.ToString, (New List(Of Byte)).ToArray)
+            ret.Add(fError & EnumFrameError.Exception.ToString, New Byte() {})
             CheckDecodeFrame = EnumFrameError.Exception
         End Try
 

@@ -203,7 +203,7 @@ Public Class FormSearch
         End If
 
         Try
-            Dim row As DataRow = (CType(rowView.DataBoundItem, DataRowView)).Row
+            Dim row As DataRow = CType(rowView.DataBoundItem, DataRowView).Row
             selectedDiscoveredStation.PortName = row("COM")
             selectedDiscoveredStation.StationModel = row("Model")
             If row("Addresses") = True Then

@@ -222,7 +222,7 @@ Friend Class rs232_ControlStackStation
         Call ReadMaxTemp()
 
         For iPort As Integer = 0 To Info_Port.Length - 1
-            Call ReadSelectTemp(CInt(iPort + 1))
+            Call ReadSelectTemp(iPort + 1)
 
         Next
     End Sub
@@ -250,7 +250,7 @@ Friend Class rs232_ControlStackStation
         Call ReadMinTemp()
 
         For iPort As Integer = 0 To Info_Port.Length - 1
-            Call ReadSelectTemp(CInt(iPort + 1))
+            Call ReadSelectTemp(iPort + 1)
         Next
     End Sub
     'Se envía y elimina del histórico
@@ -492,11 +492,11 @@ Friend Class rs232_ControlStackStation
         ' The decode reads the units digit as the tool status, so for a non-negative value the
         ' stored ToolStatus is always the member for 0 or 1.
         GetStatusDataFromRs232Data(value, Sleep_OnOff, Hiber_OnOff, Extractor_OnOff, Desold_OnOff, ToolStatus)
-        Info_Port(CInt(PortNbr - 1)).ToolStatus.ToolStatus = ToolStatus
-        Info_Port(CInt(PortNbr - 1)).ToolStatus.Sleep_OnOff = Sleep_OnOff
-        Info_Port(CInt(PortNbr - 1)).ToolStatus.Hiber_OnOff = Hiber_OnOff
-        Info_Port(CInt(PortNbr - 1)).ToolStatus.Extractor_OnOff = Extractor_OnOff
-        Info_Port(CInt(PortNbr - 1)).ToolStatus.Desold_OnOff = Desold_OnOff
+        Info_Port(PortNbr - 1).ToolStatus.ToolStatus = ToolStatus
+        Info_Port(PortNbr - 1).ToolStatus.Sleep_OnOff = Sleep_OnOff
+        Info_Port(PortNbr - 1).ToolStatus.Hiber_OnOff = Hiber_OnOff
+        Info_Port(PortNbr - 1).ToolStatus.Extractor_OnOff = Extractor_OnOff
+        Info_Port(PortNbr - 1).ToolStatus.Desold_OnOff = Desold_OnOff
         Call ReadStatusPort(PortNbr)
     End Sub
     ''' <summary>
@@ -666,7 +666,7 @@ Friend Class rs232_ControlStackStation
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' Stored locally before any reply, so repeated presses show the new value. The RST reply
         ' to the read queued next overwrites it.
-        Info_Port(CInt(PortNbr - 1)).ToolParam.SelectedTemp.Value = value.Value
+        Info_Port(PortNbr - 1).ToolParam.SelectedTemp.Value = value.Value
         Call ReadSelectTemp(PortNbr)
     End Sub
     'Se envía y elimina del histórico
@@ -738,7 +738,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
-        Info_Port(CInt(PortNbr - 1)).ToolParam.HigherTempAlarm.Value = value.Value
+        Info_Port(PortNbr - 1).ToolParam.HigherTempAlarm.Value = value.Value
         Call ReadHigherTemp(PortNbr)
     End Sub
     'Se envía y elimina del histórico
@@ -760,7 +760,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
-        Info_Port(CInt(PortNbr - 1)).ToolParam.LowerTempAlarm.Value = value.Value
+        Info_Port(PortNbr - 1).ToolParam.LowerTempAlarm.Value = value.Value
         Call ReadLowerTemp(PortNbr)
     End Sub
     'Se envía y elimina del histórico
@@ -799,7 +799,7 @@ Friend Class rs232_ControlStackStation
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
-        Info_Port(CInt(PortNbr - 1)).SelectedSolder = value
+        Info_Port(PortNbr - 1).SelectedSolder = value
         Call ReadSelectedSolder(PortNbr)
 
     End Sub
@@ -871,7 +871,7 @@ Friend Class rs232_ControlStackStation
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
-        Info_Port(CInt(PortNbr - 1)).EnergySoldering = value
+        Info_Port(PortNbr - 1).EnergySoldering = value
         Call ReadEnergySoldering(PortNbr)
     End Sub
     Public Sub ReadEnergySoldering(ByVal PortNbr As Integer)
@@ -894,7 +894,7 @@ Friend Class rs232_ControlStackStation
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
-        Info_Port(CInt(PortNbr - 1)).ErrorSoldering = value
+        Info_Port(PortNbr - 1).ErrorSoldering = value
         Call ReadErrorSoldering(PortNbr)
     End Sub
     Public Sub ReadErrorSoldering(ByVal PortNbr As Integer)
@@ -946,7 +946,7 @@ Friend Class rs232_ControlStackStation
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' The slot is found through SearchToolArray, so ToolNbr must be in the supported list or
         ' this line throws after the command has already been sent.
-        Info_Port(CInt(PortNbr - 1)).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).SleepTime = value
+        Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).SleepTime = value
         Call ReadSleepDelay(PortNbr, ToolNbr)
     End Sub
     'Se envía y elimina del histórico
@@ -968,7 +968,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
-        Info_Port(CInt(PortNbr - 1)).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).SleepTemp.Value = value.Value
+        Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).SleepTemp.Value = value.Value
         Call ReadSleepTemp(PortNbr, ToolNbr)
     End Sub
     'Se envía y elimina del histórico
@@ -991,7 +991,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
-        Info_Port(CInt(PortNbr - 1)).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).HiberTime = value
+        Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).HiberTime = value
         Call ReadHiberDelay(PortNbr, ToolNbr)
     End Sub
 
@@ -1021,7 +1021,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Device = 0
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
-        Info_Port(CInt(PortNbr - 1)).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).AdjustTemp.Value = value.Value
+        Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).AdjustTemp.Value = value.Value
         Call ReadAjustTemp(PortNbr, ToolNbr)
     End Sub
 
@@ -1131,7 +1131,7 @@ Friend Class rs232_ControlStackStation
         Call ReadMaxFlow()
         'VAMOS POR LOS PUERTOS PARA ACTUALIZAR TODAS LAS TEMPERATURAS SELECCIONADAS
         For iPort As Integer = 0 To Info_Port.Length - 1
-            Call ReadSelectTemp(CInt(iPort + 1))
+            Call ReadSelectTemp(iPort + 1)
         Next
     End Sub
 
@@ -1157,7 +1157,7 @@ Friend Class rs232_ControlStackStation
 
         'VAMOS POR LOS PUERTOS PARA ACTUALIZAR TODAS LAS TEMPERATURAS SELECCIONADAS
         For iPort As Integer = 0 To Info_Port.Length - 1
-            Call ReadSelectTemp(CInt(iPort + 1))
+            Call ReadSelectTemp(iPort + 1)
         Next
     End Sub
 
@@ -1182,7 +1182,7 @@ Friend Class rs232_ControlStackStation
         Call ReadMaxExtTemp()
 
         For iPort As Integer = 0 To Info_Port.Length - 1
-            Call ReadSelectTemp(CInt(iPort + 1))
+            Call ReadSelectTemp(iPort + 1)
         Next
     End Sub
 
@@ -1207,7 +1207,7 @@ Friend Class rs232_ControlStackStation
         Call ReadMinExtTemp()
 
         For iPort As Integer = 0 To Info_Port.Length - 1
-            Call ReadSelectTemp(CInt(iPort + 1))
+            Call ReadSelectTemp(iPort + 1)
         Next
     End Sub
 
@@ -1614,9 +1614,9 @@ Friend Class rs232_ControlStackStation
                     ReadToolError(iGetInfoPortNbrOnly)
                 Else
                     For iPort As Integer = 0 To Info_Port.Length - 1
-                        Call ReadMOSTemp(CInt(iPort + 1))
-                        Call ReadToolError(CInt(iPort + 1))
-                        Call ReadSelectTemp(CInt(iPort + 1))
+                        Call ReadMOSTemp(iPort + 1)
+                        Call ReadToolError(iPort + 1)
+                        Call ReadSelectTemp(iPort + 1)
                     Next
                 End If
                 Call ReadTrafoTemp()
@@ -1627,7 +1627,7 @@ Friend Class rs232_ControlStackStation
                     ReadAlarmTemp(iGetInfoPortNbrOnly)
                 Else
                     For iPort As Integer = 0 To Info_Port.Length - 1
-                        Call ReadAlarmTemp(CInt(iPort + 1))
+                        Call ReadAlarmTemp(iPort + 1)
                     Next
                 End If
 
@@ -1691,7 +1691,7 @@ Friend Class rs232_ControlStackStation
                 LoadCountersSF()
             Else
                 For i As Integer = 0 To Info_Port.Length - 1
-                    LoadPortCounters(CInt(i + 1))
+                    LoadPortCounters(i + 1)
                 Next
             End If
         End If
@@ -1733,8 +1733,8 @@ Friend Class rs232_ControlStackStation
         If Me.Info_Station.Type = eStationType.SOLD Then
             RaiseEvent Action("LoadPortTransistors")
             For i As Integer = 0 To Info_Port.Length - 1
-                Call ReadMOSTemp(CInt(i + 1))
-                Call ReadToolError(CInt(i + 1))
+                Call ReadMOSTemp(i + 1)
+                Call ReadToolError(i + 1)
             Next
         End If
     End Sub
@@ -1750,7 +1750,7 @@ Friend Class rs232_ControlStackStation
             End If
 
             For iPort As Integer = iStartPort To iEndPort
-                Call ReadSelectTemp(CInt(iPort))
+                Call ReadSelectTemp(iPort)
 
                 If Me.Info_Station.Type = eStationType.SOLD Then
                     Call ReadHigherTemp(iPort)
@@ -1816,7 +1816,7 @@ Friend Class rs232_ControlStackStation
             End If
 
             For iPort As Integer = iStartPort To iEndPort
-                LoadInfoPort(CInt(iPort))
+                LoadInfoPort(iPort)
             Next
         End If
     End Sub
@@ -2076,7 +2076,7 @@ Friend Class rs232_ControlStackStation
                 Case Mid("RPE", 2)
                     ' CByte throws OverflowException for values outside 0–255, and the exception
                     ' leaves this handler.
-                    If ControlHeader = 65 Then If iPortContNbr > 0 Then Info_Port(CInt(iPortContNbr - 1)).ToolStatus.ToolError = CType(CByte(iStatusNbr), cls_EnumConstMILEVIA.ToolError)
+                    If ControlHeader = 65 Then If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.ToolError = CType(CByte(iStatusNbr), cls_EnumConstMILEVIA.ToolError)
                 Case Mid("RPS", 2)
                     If ControlHeader = 65 Then
                         If iPortContNbr > 0 And sRequestControlCode = "R" Then
@@ -2140,10 +2140,10 @@ Friend Class rs232_ControlStackStation
                         If iPortContNbr > 0 Then
                             GetAlarmsTempFromRs232Data(iStatusNbr, HigherAlarm_OnOff, LowerAlarm_OnOff)
                             If HigherAlarm_OnOff = cls_EnumConstMILEVIA.OnOff._ON Then
-                                Info_Port(CInt(iPortContNbr - 1)).ToolParam.TempAlarmHigher_OnOff = cls_EnumConstMILEVIA.OnOff._ON
+                                Info_Port(iPortContNbr - 1).ToolParam.TempAlarmHigher_OnOff = cls_EnumConstMILEVIA.OnOff._ON
                             End If
                             If LowerAlarm_OnOff = cls_EnumConstMILEVIA.OnOff._ON Then
-                                Info_Port(CInt(iPortContNbr - 1)).ToolParam.TempAlarmLower_OnOff = cls_EnumConstMILEVIA.OnOff._ON
+                                Info_Port(iPortContNbr - 1).ToolParam.TempAlarmLower_OnOff = cls_EnumConstMILEVIA.OnOff._ON
                             End If
                         End If
                     End If
