@@ -97,7 +97,7 @@ Friend MustInherit Class CSearchConnect
                         For Each message As FIFO_MessagesRs232.Message In m_MessagesFIFOIn.GetTable
                             Dim sControlCode As String = RoutinesLibrary.Data.DataType.StringUtils.ByteArrayToASCIIString(message.ControlCode)
                             ' Only the first handshake reply in the batch is reported.
-                            If message.ControlHeader = 65 And sControlCode = RS232_HS Then
+                            If message.ControlHeader = clsFrameRs232.CONTROL_ACK And sControlCode = RS232_HS Then
                                 ' The model text is decoded as UTF-8, with leading and trailing
                                 ' spaces removed.
                                 sStationModel = Trim(System.Text.Encoding.UTF8.GetString(message.Datos))

@@ -267,19 +267,19 @@ Friend Class clsFrameRs232
             If m_FrameProtocol = EnumProtocolRs232.Addresses Then
                 ' Format gives at least two digits and only the first two characters are
                 ' taken: 7 becomes "07", 123 becomes "12".
-                _StringFrame.AddRange(System.Text.Encoding.ASCII.GetBytes(Microsoft.VisualBasic.Format(SourceAddress, "00").ToCharArray(), 0, 2))
-                _StringFrame.AddRange(System.Text.Encoding.ASCII.GetBytes(Microsoft.VisualBasic.Format(TargetAddress, "00").ToCharArray(), 0, 2))
+                _StringFrame.AddRange(System.Text.Encoding.ASCII.GetBytes(Microsoft.VisualBasic.Format(SourceAddress, "00").ToCharArray(), 0, LENGTH_SOURCE))
+                _StringFrame.AddRange(System.Text.Encoding.ASCII.GetBytes(Microsoft.VisualBasic.Format(TargetAddress, "00").ToCharArray(), 0, LENGTH_TARGET))
             End If
 
             ' Forces the header to exactly one character; an empty string becomes a space.
-            sControlHeader = sControlHeader.PadRight(1)
-            sControlHeader = sControlHeader.Substring(0, 1)
+            sControlHeader = sControlHeader.PadRight(LENGTH_HEADER)
+            sControlHeader = sControlHeader.Substring(0, LENGTH_HEADER)
             _StringFrame.Add(System.Text.Encoding.ASCII.GetBytes(sControlHeader)(0))
 
             ' The code is padded with spaces or cut to exactly three characters so the fixed
             ' offsets hold.
-            sControlCode = sControlCode.PadRight(3)
-            sControlCode = sControlCode.Substring(0, 3)
+            sControlCode = sControlCode.PadRight(LENGTH_CODE)
+            sControlCode = sControlCode.Substring(0, LENGTH_CODE)
             _StringFrame.AddRange(System.Text.Encoding.ASCII.GetBytes(sControlCode))
 
             ' Data is appended unchecked; only 0 or 5 bytes give a frame that CheckFrame
@@ -513,22 +513,22 @@ Friend Class clsFrameRs232
                 bAddress = True
 
                 vals.Clear()
-                Dim valAddress(1) As Byte
+                Dim valAddress(LENGTH_SOURCE - 1) As Byte
 
-                Array.Copy(myFrameData, pos, valAddress, 0, 2)
+                Array.Copy(myFrameData, pos, valAddress, 0, LENGTH_SOURCE)
                 vals.AddRange(valAddress)
                 ret.Add(fSOU, vals.ToArray)
 
                 vals.Clear()
-                pos = pos + 2
-                Array.Copy(myFrameData, pos, valAddress, 0, 2)
+                pos = pos + LENGTH_SOURCE
+                Array.Copy(myFrameData, pos, valAddress, 0, LENGTH_TARGET)
                 vals.AddRange(valAddress)
                 ret.Add(fTAR, vals.ToArray)
 
                 vals.Clear()
-                pos = pos + 2
-                Dim valH(0) As Byte
-                Array.Copy(myFrameData, pos, valH, 0, 1)
+                pos = pos + LENGTH_TARGET
+                Dim valH(LENGTH_HEADER - 1) As Byte
+                Array.Copy(myFrameData, pos, valH, 0, LENGTH_HEADER)
                 vals.AddRange(valH)
 
                 Select Case myFrameData(pos)
@@ -583,13 +583,13 @@ Friend Class clsFrameRs232
             ' pos is 1 without addresses and 5 with them, so the code starts at 2 or 6, and
             ' ETX or data at 5 or 9. The length check above keeps these copies inside the
             ' array.
-            pos = pos + 1
-            Dim valCode(2) As Byte
-            Array.Copy(myFrameData, pos, valCode, 0, 3)
+            pos = pos + LENGTH_HEADER
+            Dim valCode(LENGTH_CODE - 1) As Byte
+            Array.Copy(myFrameData, pos, valCode, 0, LENGTH_CODE)
             vals.AddRange(valCode)
             ret.Add(fCOD, vals.ToArray())
 
-            pos = pos + 3
+            pos = pos + LENGTH_CODE
             If myFrameData(pos) = ETX Then
                 vals.Clear()
                 vals.Add(myFrameData(pos))
@@ -597,12 +597,12 @@ Friend Class clsFrameRs232
 
             Else
                 vals.Clear()
-                Dim valData(4) As Byte
-                Array.Copy(myFrameData, pos, valData, 0, 5)
+                Dim valData(LENGTH_DATA - 1) As Byte
+                Array.Copy(myFrameData, pos, valData, 0, LENGTH_DATA)
                 vals.AddRange(valData)
                 ret.Add(fDAT, vals.ToArray)
 
-                pos = pos + 5
+                pos = pos + LENGTH_DATA
                 vals.Clear()
                 If myFrameData(pos) = ETX Then
                     vals.Add(myFrameData(pos))
@@ -718,13 +718,13 @@ Friend Class clsFrameRs232
                         StatusIn = EnumEstadoIn.RxStartSTX
                         m_myFrameData.Add(val)
                         Dim ba() As Byte = m_myFrameData.GetArray
-                        Dim valCode(2) As Byte
-                        Dim valData(4) As Byte
+                        Dim valCode(LENGTH_CODE - 1) As Byte
+                        Dim valData(LENGTH_DATA - 1) As Byte
                         vals.Clear()
                         If CheckDecodeFrame(ba, vals) = EnumFrameError.Ok Then
                             Dim result As Byte
-                            Dim valSource(1) As Byte
-                            Dim valTarget(1) As Byte
+                            Dim valSource(LENGTH_SOURCE - 1) As Byte
+                            Dim valTarget(LENGTH_TARGET - 1) As Byte
                             Dim iSource As Byte
                             Dim iTarget As Byte
                             ' The layout is detected per frame from the decoded keys, not from
@@ -733,17 +733,17 @@ Friend Class clsFrameRs232
                             If vals.ContainsKey(fSOU) And vals.ContainsKey(fTAR) Then
                                 'Es un mensaje CON Ids
                                 bAddress = True
-                                Array.Copy(vals.Item(fSOU), valSource, 2)
+                                Array.Copy(vals.Item(fSOU), valSource, LENGTH_SOURCE)
                                 ' The two ASCII digits convert implicitly to a Byte, e.g. "07"
                                 ' gives 7. Non-digit bytes throw, which resets the buffer and
                                 ' drops the rest of Data.
                                 iSource = System.Text.Encoding.ASCII.GetString(valSource)
-                                Array.Copy(vals.Item(fTAR), valTarget, 2)
+                                Array.Copy(vals.Item(fTAR), valTarget, LENGTH_TARGET)
                                 iTarget = System.Text.Encoding.ASCII.GetString(valTarget)
                                 result = vals.Item(fHEA)(0)
-                                Array.Copy(vals.Item(fCOD), valCode, 3)
+                                Array.Copy(vals.Item(fCOD), valCode, LENGTH_CODE)
                                 If vals.ContainsKey(fDAT) Then
-                                    Array.Copy(vals.Item(fDAT), valData, 5)
+                                    Array.Copy(vals.Item(fDAT), valData, LENGTH_DATA)
                                 End If
                             Else
                                 'Es un mensaje SIN Ids
@@ -751,9 +751,9 @@ Friend Class clsFrameRs232
                                 iSource = 0
                                 iTarget = 0
                                 result = vals.Item(fHEA)(0)
-                                Array.Copy(vals.Item(fCOD), valCode, 3)
+                                Array.Copy(vals.Item(fCOD), valCode, LENGTH_CODE)
                                 If vals.ContainsKey(fDAT) Then
-                                    Array.Copy(vals.Item(fDAT), valData, 5)
+                                    Array.Copy(vals.Item(fDAT), valData, LENGTH_DATA)
                                 End If
                             End If
                             msg = New FIFO_MessagesRs232.Message
@@ -898,12 +898,12 @@ Friend Class clsFrameRs232
                         StatusIn = EnumEstadoIn.RxStartSTX
                         m_myFrameData.Add(val)
                         Dim ba() As Byte
-                        Dim valCode(2) As Byte
-                        Dim valData(4) As Byte
+                        Dim valCode(LENGTH_CODE - 1) As Byte
+                        Dim valData(LENGTH_DATA - 1) As Byte
                         If CheckFrame(m_myFrameData) = EnumFrameError.Ok Then
                             Dim result As Byte
-                            Dim valSource(1) As Byte
-                            Dim valTarget(1) As Byte
+                            Dim valSource(LENGTH_SOURCE - 1) As Byte
+                            Dim valTarget(LENGTH_TARGET - 1) As Byte
                             Dim iSource As Byte
                             Dim iTarget As Byte
                             ba = m_myFrameData.GetArray
@@ -912,23 +912,23 @@ Friend Class clsFrameRs232
                             ' 5-9. A byte other than ETX at 9 or 5 means data is present.
                             If m_FrameProtocol = EnumProtocolRs232.Addresses Then
                                 'Es un mensaje CON Ids
-                                Array.Copy(ba, 1, valSource, 0, 2)
+                                Array.Copy(ba, 1, valSource, 0, LENGTH_SOURCE)
                                 iSource = System.Text.Encoding.ASCII.GetString(valSource)
-                                Array.Copy(ba, 3, valTarget, 0, 2)
+                                Array.Copy(ba, 3, valTarget, 0, LENGTH_TARGET)
                                 iTarget = System.Text.Encoding.ASCII.GetString(valTarget)
                                 result = ba(5)
-                                Array.Copy(ba, 6, valCode, 0, 3)
+                                Array.Copy(ba, 6, valCode, 0, LENGTH_CODE)
                                 If ba(9) <> ETX Then
-                                    Array.Copy(ba, 9, valData, 0, 5)
+                                    Array.Copy(ba, 9, valData, 0, LENGTH_DATA)
                                 End If
                             Else
                                 'Es un mensaje SIN Ids
                                 iSource = 0
                                 iTarget = 0
                                 result = ba(1)
-                                Array.Copy(ba, 2, valCode, 0, 3)
+                                Array.Copy(ba, 2, valCode, 0, LENGTH_CODE)
                                 If ba(5) <> ETX Then
-                                    Array.Copy(ba, 5, valData, 0, 5)
+                                    Array.Copy(ba, 5, valData, 0, LENGTH_DATA)
                                 End If
                             End If
                             msg = New FIFO_MessagesRs232.Message

@@ -186,7 +186,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSMN"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         ' Send returns the stream number that the reply will carry. The request is stored under
         ' that number so the reply handler can tell a read from a write. An empty Datos sends the
         ' command with no data.
@@ -200,7 +200,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.CommandStr = "RMAT"
         ReDim Mensaje.Datos(-1)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -214,7 +214,7 @@ Friend Class rs232_ControlStackStation
         ' the array GetBytes returns, not that of the ReDim above.
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WMAT"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' After the limit is written, the limit and every port's selected temperature are read
@@ -232,7 +232,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RMIT"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -244,7 +244,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WMIT"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Call ReadMinTemp()
@@ -259,7 +259,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RPLM"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -271,7 +271,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WPLM"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' Stored locally at once; the RPLM reply queued next overwrites it.
@@ -284,7 +284,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSER"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -296,7 +296,7 @@ Friend Class rs232_ControlStackStation
         ' The trailing space is part of the command. It keeps the code four characters long with
         ' no digit, so the reply decodes as "TT " and not as the per-port tip temperature "TT".
         Mensaje.CommandStr = "RTT "
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -306,7 +306,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "WRSP"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Call LoadStationParam()
@@ -318,7 +318,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "WRST"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -331,7 +331,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(0, StrDup(5, "0")))
         ' Same command and data as SaveSettingsNVSSF.
         Mensaje.CommandStr = "WNVS"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -342,7 +342,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "ROH" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -351,7 +351,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RWH" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -360,7 +360,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RTC" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -369,7 +369,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSC" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -379,7 +379,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCP" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -388,7 +388,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCW" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -397,7 +397,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCS" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -406,7 +406,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCH" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -415,7 +415,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCN" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -425,7 +425,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCC" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -434,7 +434,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSC" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -443,7 +443,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCD" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -455,7 +455,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RPS" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -478,7 +478,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WPS" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -640,7 +640,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RCT" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -650,7 +650,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RST" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -661,7 +661,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WST" & CStr(PortNbr)
 
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' Stored locally before any reply, so repeated presses show the new value. The RST reply
@@ -675,7 +675,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RTT" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -685,7 +685,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RPP" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -695,7 +695,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RPE" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -705,7 +705,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RQT" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -715,7 +715,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RED" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -725,7 +725,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RHA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -735,7 +735,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WHA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Port(PortNbr - 1).ToolParam.HigherTempAlarm.Value = value.Value
@@ -747,7 +747,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RLA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -757,7 +757,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WLA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Port(PortNbr - 1).ToolParam.LowerTempAlarm.Value = value.Value
@@ -769,7 +769,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RTA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -795,7 +795,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WSS" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -808,7 +808,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSS" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -817,7 +817,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RGS" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -827,7 +827,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WTA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -836,7 +836,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WTO" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -846,7 +846,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WSA" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -857,7 +857,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WSO" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -867,7 +867,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WEN" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -879,7 +879,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "REN" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -890,7 +890,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value, StrDup(5, "0")))
         Mensaje.CommandStr = "WES" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -902,7 +902,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RES" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -915,7 +915,7 @@ Friend Class rs232_ControlStackStation
         ' Unlike the other reads, this one sends "00000" as data.
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(0, StrDup(5, "0")))
         Mensaje.CommandStr = "RSVR"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -930,7 +930,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RD" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -941,7 +941,7 @@ Friend Class rs232_ControlStackStation
         Dim iValor As Integer = CInt(value)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(iValor, StrDup(5, "0")))
         Mensaje.CommandStr = "WD" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' The slot is found through SearchToolArray, so ToolNbr must be in the supported list or
@@ -955,7 +955,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RS" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -965,7 +965,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WS" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).SleepTemp.Value = value.Value
@@ -977,7 +977,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RH" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -988,7 +988,7 @@ Friend Class rs232_ControlStackStation
         Dim iValor As Integer = CInt(value)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(iValor, StrDup(5, "0")))
         Mensaje.CommandStr = "WH" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).HiberTime = value
@@ -1001,7 +1001,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RA" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1018,7 +1018,7 @@ Friend Class rs232_ControlStackStation
             Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         End If
         Mensaje.CommandStr = "WA" & CStr(PortNbr) & CStr(ToolNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Port(PortNbr - 1).ToolParam.ToolSettings(SearchToolArray(ToolNbr)).AdjustTemp.Value = value.Value
@@ -1040,7 +1040,7 @@ Friend Class rs232_ControlStackStation
                 Mensaje.CommandStr &= CStr(ToolNbr)
             End If
         End If
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         'Publicar el mensaje para las suscripciones
@@ -1096,7 +1096,7 @@ Friend Class rs232_ControlStackStation
                     Mensaje.CommandStr &= CStr(ToolNbr)
                 End If
             End If
-            Mensaje.Device = 0
+            Mensaje.Device = DEVICE
             iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
             MessageTable.PutMessage(iMsgCode, Mensaje)
             'Publicar el mensaje para las suscripciones
@@ -1115,7 +1115,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RMAF"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1125,7 +1125,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WMAF"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Call ReadMaxFlow()
@@ -1140,7 +1140,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RMIF"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1150,7 +1150,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WMIF"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Call ReadMinFlow()
@@ -1166,7 +1166,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RMAE"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1176,7 +1176,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WMAE"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Call ReadMaxExtTemp()
@@ -1191,7 +1191,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RMIE"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1201,7 +1201,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(value.Value, StrDup(5, "0")))
         Mensaje.CommandStr = "WMIE"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Call ReadMinExtTemp()
@@ -1216,7 +1216,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RAT" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1227,7 +1227,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSF" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1238,7 +1238,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RET" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1249,7 +1249,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSE" & CStr(PortNbr)
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1265,7 +1265,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSMN"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1275,7 +1275,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RECV"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1286,7 +1286,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(1, StrDup(5, "0")))
         Mensaje.CommandStr = "WECV"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' Set to OK locally at once. The RECV read queued next replaces it with what the station
@@ -1303,7 +1303,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RMOD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1313,7 +1313,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(CInt(mode), StrDup(5, "0")))
         Mensaje.CommandStr = "WMOD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Station.FeedingModeSF = mode
@@ -1326,7 +1326,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RTHI"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1336,7 +1336,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(CInt(thickness), StrDup(5, "0")))
         Mensaje.CommandStr = "WTHI"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Station.WireThicknessSF = thickness
@@ -1349,7 +1349,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RLEN"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1364,7 +1364,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Left(Format(iValor, StrDup(5, "0")), 5))
         Mensaje.CommandStr = "WLEN"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' The millimetre value is stored locally before any reply. The RLEN reply then overwrites
@@ -1379,7 +1379,7 @@ Friend Class rs232_ControlStackStation
         Dim iMsgCode As UInteger
         ReDim Mensaje.Datos(-1)
         Mensaje.CommandStr = "RSPD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1393,7 +1393,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Left(Format(iValor, StrDup(5, "0")), 5))
         Mensaje.CommandStr = "WSPD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Station.FeedingSpeedSF_MM = MM
@@ -1407,7 +1407,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(CInt(direction), StrDup(5, "0")))
         Mensaje.CommandStr = "WSFD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1417,7 +1417,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(0, StrDup(5, "0")))
         Mensaje.CommandStr = "WSSD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1428,7 +1428,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(1, StrDup(5, "0")))
         Mensaje.CommandStr = "WSLD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1439,7 +1439,7 @@ Friend Class rs232_ControlStackStation
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(0, StrDup(5, "0")))
         ' Same command as WriteStartLoadingSF: 0 stops loading and 1 starts it.
         Mensaje.CommandStr = "WSLD"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1450,7 +1450,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Format(0, StrDup(5, "0")))
         Mensaje.CommandStr = "WNVS"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -1468,7 +1468,7 @@ Friend Class rs232_ControlStackStation
         Else
             Mensaje.CommandStr = "RCPT"
         End If
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
 
@@ -1480,7 +1480,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Left(Format(0, StrDup(5, "0")), 5))
         Mensaje.CommandStr = "WCPP"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         ' Only the partial counter is reset, locally and on the station; the total counter is left
@@ -1498,7 +1498,7 @@ Friend Class rs232_ControlStackStation
         Else
             Mensaje.CommandStr = "RCFT"
         End If
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1509,7 +1509,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Left(Format(0, StrDup(5, "0")), 5))
         Mensaje.CommandStr = "WCFP"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Station.CountersSF.ContFeedingHoursPartial = 0
@@ -1525,7 +1525,7 @@ Friend Class rs232_ControlStackStation
         Else
             Mensaje.CommandStr = "RCTT"
         End If
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
     End Sub
@@ -1536,7 +1536,7 @@ Friend Class rs232_ControlStackStation
         ReDim Mensaje.Datos(4)
         Mensaje.Datos = System.Text.Encoding.ASCII.GetBytes(Left(Format(0, StrDup(5, "0")), 5))
         Mensaje.CommandStr = "WCTP"
-        Mensaje.Device = 0
+        Mensaje.Device = DEVICE
         iMsgCode = rs232_Stack_apl_MILEVIA_Int.Send(Mensaje.CommandStr, Mensaje.Device, Mensaje.Datos)
         MessageTable.PutMessage(iMsgCode, Mensaje)
         Info_Station.CountersSF.ContTinFedMetersPartial = 0
@@ -1984,22 +1984,22 @@ Friend Class rs232_ControlStackStation
                 Case Mid("   ", 2) 'MACRO
 
                 Case Mid("RMAT", 2)
-                    If ControlHeader = 65 Then Me.Info_Station.MaxTemp.Value = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Me.Info_Station.MaxTemp.Value = iStatusNbr
 
                 Case Mid("RMIT", 2)
-                    If ControlHeader = 65 Then Me.Info_Station.MinTemp.Value = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Me.Info_Station.MinTemp.Value = iStatusNbr
 
                 Case Mid("RPLM", 2)
-                    If ControlHeader = 65 Then Me.Info_Station.PowerLimit = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Me.Info_Station.PowerLimit = iStatusNbr
 
                 ' "TT " with the trailing space is the transformer reading queued by
                 ' ReadTrafoTemp. ReadTipTemp sends "RTT" plus a port digit, and that reply is cut
                 ' to "TT" above, so the space is what keeps the two apart.
                 Case Mid("RTT ", 2)
-                    If ControlHeader = 65 Then Me.Info_Station.Temp_TRAFO.Value = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Me.Info_Station.Temp_TRAFO.Value = iStatusNbr
 
                 Case Mid("RSMN", 2), Mid("RSMN", 2)
-                    If ControlHeader = 65 Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
 
                         ' The trimmed model string is both the configuration lookup key and
                         ' Info_Station.Model. The port and tool arrays are rebuilt from it before
@@ -2019,10 +2019,10 @@ Friend Class rs232_ControlStackStation
                 Case Mid("RSER", 2)
                     ' Only a nonzero error is stored, so a zero reply leaves the last StationError
                     ' in place.
-                    If ControlHeader = 65 AndAlso iStatusNbr > 0 Then Info_Station.StationError = CType(iStatusNbr, cls_EnumConstMILEVIA.StationError)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iStatusNbr > 0 Then Info_Station.StationError = CType(iStatusNbr, cls_EnumConstMILEVIA.StationError)
 
                 Case Mid("WRSP", 2)
-                    If ControlHeader = 65 Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
                         'Si ha habido reset de configuración volvemos a leer los datos de la estación
                         Call LoadStationParam()
                         Call LoadAllToolParam()
@@ -2032,7 +2032,7 @@ Friend Class rs232_ControlStackStation
                     ' and any other header selects "HDR". Once a model is set, the reply is a MOS
                     ' temperature.
                     If Info_Station.Model = "" Then
-                        If ControlHeader = 65 Then
+                        If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
                             sInfoToFrontEnd = "DDR"
                         Else
                             sInfoToFrontEnd = "HDR"
@@ -2045,7 +2045,7 @@ Friend Class rs232_ControlStackStation
 
                         Call myStartConection()
                     Else
-                        If ControlHeader = 65 AndAlso iPortContNbr > 0 Then
+                        If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then
                             'Pregunto la herramienta para saber la que hay en el puerto
                             Call ReadConnectTool(iPortContNbr)
                             ' The MOS temperature is stored after the tool query has been queued.
@@ -2056,29 +2056,29 @@ Friend Class rs232_ControlStackStation
                 Case Mid("RCT", 2)
                     ' Port digits are 1-based and index Info_Port at digit − 1. A digit above the
                     ' number of configured ports throws IndexOutOfRangeException.
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.ConnectedToolNbr = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.ConnectedToolNbr = iStatusNbr
 
                 Case Mid("RST", 2)
                     ' Replies to a WST write are skipped here. The value WriteSelectTemp stored
                     ' locally stays until the follow-up read is answered.
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.SelectedTemp.Value = iStatusNbr
                     End If
 
                 Case Mid("RTT", 2)
-                    If ControlHeader = 65 Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
                         If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.ActualTemp(0).Value = iStatusNbr
                     End If
                 Case Mid("RPP", 2)
-                    If ControlHeader = 65 Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
                         If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.Power_x_Mil(0) = iStatusNbr
                     End If
                 Case Mid("RPE", 2)
                     ' CByte throws OverflowException for values outside 0–255, and the exception
                     ' leaves this handler.
-                    If ControlHeader = 65 Then If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.ToolError = CType(CByte(iStatusNbr), cls_EnumConstMILEVIA.ToolError)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.ToolError = CType(CByte(iStatusNbr), cls_EnumConstMILEVIA.ToolError)
                 Case Mid("RPS", 2)
-                    If ControlHeader = 65 Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
                         If iPortContNbr > 0 And sRequestControlCode = "R" Then
                             ' ConnectedToolNbr comes from the last RCT reply. Until one has
                             ' arrived it keeps its starting value, and the alternate decode below
@@ -2123,20 +2123,20 @@ Friend Class rs232_ControlStackStation
                         End If
                     End If
                 Case Mid("RED", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.TimeToSleepHibern = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolStatus.TimeToSleepHibern = iStatusNbr
                 Case Mid("RHA", 2)
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.HigherTempAlarm.Value = iStatusNbr
                     End If
                 Case Mid("RLA", 2)
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.LowerTempAlarm.Value = iStatusNbr
 
                     End If
                 ' This branch only ever sets the alarm flags to ON. A digit that decodes to
                 ' anything else leaves the stored flag unchanged.
                 Case Mid("RTA", 2)
-                    If ControlHeader = 65 Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then
                         If iPortContNbr > 0 Then
                             GetAlarmsTempFromRs232Data(iStatusNbr, HigherAlarm_OnOff, LowerAlarm_OnOff)
                             If HigherAlarm_OnOff = cls_EnumConstMILEVIA.OnOff._ON Then
@@ -2151,61 +2151,61 @@ Friend Class rs232_ControlStackStation
                 ' the tool number to its slot, and a number missing from the list yields one past
                 ' the last slot, so the assignment throws.
                 Case Mid("RA", 2)
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 And iToolNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.ToolSettings(SearchToolArray(Control)).AdjustTemp.Value = iStatusNbr
                     End If
                 Case Mid("RS", 2)
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 And iToolNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.ToolSettings(SearchToolArray(Control)).SleepTemp.Value = iStatusNbr
                     End If
 
                 Case Mid("RD", 2)
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 And iToolNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.ToolSettings(SearchToolArray(Control)).SleepTime = CType(iStatusNbr, cls_EnumConstMILEVIA.TimeSleep)
                     End If
                 Case Mid("RH", 2)
-                    If ControlHeader = 65 And sRequestControlCode = "R" Then
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK And sRequestControlCode = "R" Then
                         If iPortContNbr > 0 And iToolNbr > 0 Then Info_Port(iPortContNbr - 1).ToolParam.ToolSettings(SearchToolArray(Control)).HiberTime = CType(iStatusNbr, cls_EnumConstMILEVIA.TimeHibernation)
                     End If
                 Case Mid("RCP", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContPlugHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContPlugHours = iStatusNbr
                 Case Mid("RCN", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContIdleHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContIdleHours = iStatusNbr
                 Case Mid("RCS", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContSleepHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContSleepHours = iStatusNbr
                 Case Mid("RCH", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContHiberHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContHiberHours = iStatusNbr
                 Case Mid("RCW", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContWorkHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContWorkHours = iStatusNbr
                 Case Mid("RCC", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContSleepCycles = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContSleepCycles = iStatusNbr
                 Case Mid("RCD", 2)
-                    If ControlHeader = 65 AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContDesoldCycles = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK AndAlso iPortContNbr > 0 Then Info_Port(iPortContNbr - 1).Counters.ContDesoldCycles = iStatusNbr
                 Case Mid("RECV", 2)
-                    If ControlHeader = 65 Then Info_Station.StationErrorSF = CType(iStatusNbr, cls_EnumConstMILEVIA.StationErrorSF)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.StationErrorSF = CType(iStatusNbr, cls_EnumConstMILEVIA.StationErrorSF)
                 Case Mid("RMOD", 2)
-                    If ControlHeader = 65 Then Info_Station.FeedingModeSF = CType(iStatusNbr, cls_EnumConstMILEVIA.FeedingModeSF)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.FeedingModeSF = CType(iStatusNbr, cls_EnumConstMILEVIA.FeedingModeSF)
                 Case Mid("RTHI", 2)
-                    If ControlHeader = 65 Then Info_Station.WireThicknessSF = CType(iStatusNbr, cls_EnumConstMILEVIA.WireThicknessSF)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.WireThicknessSF = CType(iStatusNbr, cls_EnumConstMILEVIA.WireThicknessSF)
                 Case Mid("RSPD", 2)
                     ' The speed comes back in tenths of a millimetre, so 125 is stored as 12.5.
                     ' This is the inverse of the ×10 in WriteFeedingSpeedSF.
-                    If ControlHeader = 65 Then Info_Station.FeedingSpeedSF_MM = Decimal.Round(CDec(iStatusNbr / 10), 1)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.FeedingSpeedSF_MM = Decimal.Round(CDec(iStatusNbr / 10), 1)
                 Case Mid("RLEN", 2)
-                    If ControlHeader = 65 Then Info_Station.TinLengthSF_MM = Decimal.Round(CDec(iStatusNbr / 10), 1)
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.TinLengthSF_MM = Decimal.Round(CDec(iStatusNbr / 10), 1)
                     'counters:
                 Case Mid("RCPT", 2)
-                    If ControlHeader = 65 Then Info_Station.CountersSF.ContPlugHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.CountersSF.ContPlugHours = iStatusNbr
                 Case Mid("RCPP", 2)
-                    If ControlHeader = 65 Then Info_Station.CountersSF.ContPlugHoursPartial = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.CountersSF.ContPlugHoursPartial = iStatusNbr
                 Case Mid("RCFT", 2)
-                    If ControlHeader = 65 Then Info_Station.CountersSF.ContFeedingHours = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.CountersSF.ContFeedingHours = iStatusNbr
                 Case Mid("RCFP", 2)
-                    If ControlHeader = 65 Then Info_Station.CountersSF.ContFeedingHoursPartial = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.CountersSF.ContFeedingHoursPartial = iStatusNbr
                 Case Mid("RCTT", 2)
-                    If ControlHeader = 65 Then Info_Station.CountersSF.ContTinFedMeters = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.CountersSF.ContTinFedMeters = iStatusNbr
                 Case Mid("RCTP", 2)
-                    If ControlHeader = 65 Then Info_Station.CountersSF.ContTinFedMetersPartial = iStatusNbr
+                    If ControlHeader = rs232_Stack_dll.CONTROL_ACK Then Info_Station.CountersSF.ContTinFedMetersPartial = iStatusNbr
 
 
             End Select

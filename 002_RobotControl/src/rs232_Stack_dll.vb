@@ -127,8 +127,8 @@ Friend Class rs232_Stack_dll
             If WithAddresses Then
                 ' Addresses go out as two ASCII decimal digits, so address 7 is sent as "07",
                 ' which is bytes 48 and 55.
-                FrameList.AddRange(System.Text.Encoding.ASCII.GetBytes(Format(LocalAddress, "00").ToCharArray(), 0, 2))
-                FrameList.AddRange(System.Text.Encoding.ASCII.GetBytes(Format(TargetAddress, "00").ToCharArray(), 0, 2))
+                FrameList.AddRange(System.Text.Encoding.ASCII.GetBytes(Format(LocalAddress, "00").ToCharArray(), 0, LENGTH_SOURCE))
+                FrameList.AddRange(System.Text.Encoding.ASCII.GetBytes(Format(TargetAddress, "00").ToCharArray(), 0, LENGTH_TARGET))
             End If
             FrameList.Add(ControlHeader)
             ' Replies are only accepted with exactly LENGTH_CODE code bytes and either no data or
@@ -295,13 +295,13 @@ Friend Class rs232_Stack_dll
 
                                 cadena = FrameDataIn.GetArray
                                 If WithAddresses Then
-                                    System.Array.Copy(cadena, 1, sourceAddr, 0, 2)
+                                    System.Array.Copy(cadena, 1, sourceAddr, 0, LENGTH_SOURCE)
                                     ' The two ASCII digits are converted to a number, so "07"
                                     ' gives 7. Non-digit address bytes throw and land in the Catch
                                     ' below, which drops the rest of this chunk and all of its
                                     ' events.
                                     locDeviceSource = CByte(System.Text.Encoding.ASCII.GetString(sourceAddr))
-                                    System.Array.Copy(cadena, 3, targetAddr, 0, 2)
+                                    System.Array.Copy(cadena, 3, targetAddr, 0, LENGTH_TARGET)
                                     locDeviceTarget = CByte(System.Text.Encoding.ASCII.GetString(targetAddr))
                                     ' Offsets: STX 0, source 1-2, target 3-4, header 5, code 6-8,
                                     ' data from 9.
