@@ -47,14 +47,18 @@ Friend Module UI
     End Function
 
     ''' <summary>
+    ''' Mono's message box window keeps its text in this field.
+    ''' </summary>
+    Private ReadOnly MessageBoxText As FieldInfo = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+
+    ''' <summary>
     ''' Closes every message box open, on any thread; returns their texts.
     ''' </summary>
     Private Function CloseMessageBoxes() As List(Of String)
         Dim texts As New List(Of String)
-        Dim field = GetType(MessageBox).GetNestedType("MessageBoxForm", BindingFlags.NonPublic).GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
         For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If field.DeclaringType.IsInstanceOfType(f) AndAlso f.Visible Then
-                texts.Add(CStr(field.GetValue(f)))
+            If MessageBoxText.DeclaringType.IsInstanceOfType(f) AndAlso f.Visible Then
+                texts.Add(CStr(MessageBoxText.GetValue(f)))
                 f.DialogResult = DialogResult.OK
                 f.Close()
             End If
